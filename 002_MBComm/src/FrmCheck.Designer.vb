@@ -1,0 +1,117 @@
+Partial Class FrmCheck
+    Inherits System.Windows.Forms.Form
+
+    'Form esegue l'override del metodo Dispose per pulire l'elenco dei componenti.
+    Protected Overrides Sub Dispose(ByVal Disposing As Boolean)
+        If Disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(Disposing)
+    End Sub
+
+    'Richiesto da Progettazione Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    Public ToolTip1 As System.Windows.Forms.ToolTip
+    Public WithEvents Text1 As System.Windows.Forms.TextBox
+    Public WithEvents CancellButton As System.Windows.Forms.Button
+    Public WithEvents ConfirmButton As System.Windows.Forms.Button
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    'Annotazione: la procedura che segue è richiesta per Progettazione Windows Form
+    'Può essere modificata in Progettazione Windows Form.
+    'Non modificarla mediante l'editor del codice.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+    Me.components = New System.ComponentModel.Container
+    Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmCheck))
+    Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+    Me.Text1 = New System.Windows.Forms.TextBox
+    Me.CancellButton = New System.Windows.Forms.Button
+    Me.ConfirmButton = New System.Windows.Forms.Button
+    Me.PictureBox1 = New System.Windows.Forms.PictureBox
+    CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+    Me.SuspendLayout()
+    '
+    'Text1
+    '
+    Me.Text1.AcceptsReturn = True
+    Me.Text1.BackColor = System.Drawing.SystemColors.Window
+    Me.Text1.BorderStyle = System.Windows.Forms.BorderStyle.None
+    Me.Text1.Cursor = System.Windows.Forms.Cursors.IBeam
+    Me.Text1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.Text1.ForeColor = System.Drawing.SystemColors.WindowText
+    Me.Text1.Location = New System.Drawing.Point(100, 26)
+    Me.Text1.MaxLength = 0
+    Me.Text1.Multiline = True
+    Me.Text1.Name = "Text1"
+    Me.Text1.ReadOnly = True
+    Me.Text1.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.Text1.Size = New System.Drawing.Size(252, 63)
+    Me.Text1.TabIndex = 0
+    Me.Text1.Text = "Text1"
+    '
+    'CancellButton
+    '
+    Me.CancellButton.BackColor = System.Drawing.SystemColors.Control
+    Me.CancellButton.Cursor = System.Windows.Forms.Cursors.Default
+    Me.CancellButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    Me.CancellButton.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.CancellButton.ForeColor = System.Drawing.SystemColors.ControlText
+    Me.CancellButton.Location = New System.Drawing.Point(242, 104)
+    Me.CancellButton.Name = "Command2"
+    Me.CancellButton.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.CancellButton.Size = New System.Drawing.Size(76, 28)
+    Me.CancellButton.TabIndex = 2
+    Me.CancellButton.Text = "Cancel"
+    Me.CancellButton.UseVisualStyleBackColor = False
+    '
+    'ConfirmButton
+    '
+    Me.ConfirmButton.BackColor = System.Drawing.SystemColors.Control
+    Me.ConfirmButton.Cursor = System.Windows.Forms.Cursors.Default
+    Me.ConfirmButton.DialogResult = System.Windows.Forms.DialogResult.OK
+    Me.ConfirmButton.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.ConfirmButton.ForeColor = System.Drawing.SystemColors.ControlText
+    Me.ConfirmButton.Location = New System.Drawing.Point(125, 104)
+    Me.ConfirmButton.Name = "Command1"
+    Me.ConfirmButton.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.ConfirmButton.Size = New System.Drawing.Size(77, 28)
+    Me.ConfirmButton.TabIndex = 1
+    Me.ConfirmButton.Text = "Continue"
+    Me.ConfirmButton.UseVisualStyleBackColor = False
+    '
+    'PictureBox1
+    '
+    Me.PictureBox1.Image = CType(resources.GetObject("PictureBox1.Image"), System.Drawing.Image)
+    Me.PictureBox1.Location = New System.Drawing.Point(40, 32)
+    Me.PictureBox1.Name = "PictureBox1"
+    Me.PictureBox1.Size = New System.Drawing.Size(33, 33)
+    Me.PictureBox1.TabIndex = 3
+    Me.PictureBox1.TabStop = False
+    '
+    'frmCheck
+    '
+    Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+    Me.BackColor = System.Drawing.SystemColors.Control
+    Me.ClientSize = New System.Drawing.Size(457, 176)
+    Me.ControlBox = False
+    Me.Controls.Add(Me.PictureBox1)
+    Me.Controls.Add(Me.Text1)
+    Me.Controls.Add(Me.CancellButton)
+    Me.Controls.Add(Me.ConfirmButton)
+    Me.Cursor = System.Windows.Forms.Cursors.Default
+    Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+    Me.Location = New System.Drawing.Point(5, 29)
+    Me.Name = "frmCheck"
+    Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+    Me.Text = "Form1"
+    CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+    Me.ResumeLayout(False)
+    Me.PerformLayout()
+
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Partial Class FrmTerminal
+    Inherits System.Windows.Forms.Form
+
+End Class
