@@ -45,14 +45,14 @@ Partial Friend Class FrmTerminal
 		MainToolbar.Buttons.Item("SaveFile").ToolTipText = My.Resources.Strings.SaveDisplayToFile
 		MainToolbar.Buttons.Item("Directory").ToolTipText = My.Resources.Strings.DeviceMemoryManagement
 
-		ToolTip1.SetToolTip(ImgNotConnected0.Item(0), My.Resources.Strings.DeviceConnected)
-		ToolTip1.SetToolTip(ImgConnected0.Item(0), My.Resources.Strings.DeviceConnected)
+		ToolTip1.SetToolTip(ImgNotConnected0(0), My.Resources.Strings.DeviceConnected)
+		ToolTip1.SetToolTip(ImgConnected0(0), My.Resources.Strings.DeviceConnected)
 		
 		ConnectTime.ToolTipText = My.Resources.Strings.ConnectTime
 		
 		MainToolbar.Buttons.Item("UpgradeMBSoftware").Visible = False
 		
-		ToolTip1.SetToolTip(ImgNotConnected0.Item(1), My.Resources.Strings.TogglesMimicHint)
+		ToolTip1.SetToolTip(ImgNotConnected0(1), My.Resources.Strings.TogglesMimicHint)
 		
 		EmbosserStatusLabel.Text = My.Resources.Strings.MimicDisconnected
 		If MBOpen Then

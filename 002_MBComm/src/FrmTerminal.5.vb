@@ -630,7 +630,7 @@ Partial Friend Class FrmTerminal
             HandleIncomingData(Data, TermSize, IncomingFileName)
             Exit Sub
         End If
-        If Not WaitCmd And Not SendFile And Not ReceiveFile Then
+        If Not WaitCmd And Not SendFile And Not Module1.ReceiveFile Then
             If Not MemFlash Then
                 TermSize = TxtTerm.Text.Length
                 ' Past 32768 characters the terminal text is cut back with SubStr so the box does

@@ -1,6 +1,7 @@
 #Region "Imports"
 Imports VB = Microsoft.VisualBasic
 Imports System.Text
+Imports MB_Comm.Commands
 #End Region
 
 Module Module1
@@ -187,7 +188,7 @@ Module Module1
 
         If wrapCommand = True Then commandText = Wrap(commandText)
 
-        SaveToLog(commandText)
+        FileHandler.SaveToLog(commandText)
         Trace.TraceInformation("SendCommand({0},{1},{2},{3},..)", New Object() {commandText, timeInterval, waitStatus, wrapCommand})
 
         'Return if the comm port is not opened
@@ -471,7 +472,7 @@ Module Module1
     ''' </summary>
     Public Sub VerCmd()
         Dim CountPos, Cont1 As Short, LenTerm As Short, otherVer As Boolean
-        SendCommand(VERSION, 2000, True)
+        SendCommand(Commands.VERSION, 2000, True)
 
         Option2 = 0
         CountPos = 0

@@ -9,6 +9,7 @@ Module StringExtensions
     ''' <param name="source">The source string.</param>
     ''' <param name="start">The index at which to begin the substring search.</param>
     ''' <param name="length">An optional length for the substring.</param>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function SubStr(source As String, start As Integer, Optional length As Integer = 0) As String
         ' A Nothing source throws here, since Length is read before any check.
         If start >= source.Length Or start < 0 Then ''The start index must be in bounds
