@@ -4,7 +4,10 @@ Public Class StartTests
         Using form As New FrmTerminal()
             form.Show()
             Application.DoEvents()
-            Assert.False(String.IsNullOrEmpty(form.MnuFile.Text))
+            Assert.Equal("&File", form.MnuFile.Text)
+            Assert.Equal("&Connect Device...", form.MnuMBConnect.Text)
+            Assert.Equal("&Tools", form.MenuTools.Text)
+            Assert.Equal("Chat mode off", form.SbrStatus.Panels(0).Text)
         End Using
     End Sub
 End Class
