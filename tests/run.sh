@@ -15,14 +15,15 @@ if [ -z "$DISPLAY" ]; then
 fi
 status=0
 for dll in 001_MBUtils/tests/bin/Debug/net48/MBUtils.Tests.dll 002_MBComm/tests/bin/Debug/net48/MBComm.Tests.dll; do
-    [ -f "$dll" ] || continue
+    [ -f "$dll" ] || { echo "missing $dll"; status=1; continue; }
     (cd "$(dirname "$dll")" && LD_PRELOAD=$OLDPWD/002_MBComm/src/bin/Debug/net48/libptymodem.so mono "$runner" "$(basename "$dll")" -noshadow -parallel none -xml "$scratch/$(basename "$dll").xml") || status=1
 done
 [ -n "$xvfb" ] && kill $xvfb
 # One closing line for all assemblies: N passed, N failed.
 python3 - "$scratch" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
-p = f = s = 0
+p = s = 0
+f = 2 - len(glob.glob(sys.argv[1] + "/*.xml"))  # a runner that crashed left no report
 for x in glob.glob(sys.argv[1] + "/*.xml"):
     for a in ET.parse(x).getroot().iter("assembly"):
         p += int(a.get("passed")); f += int(a.get("failed")) + int(a.get("errors", 0)); s += int(a.get("skipped"))

@@ -1,9 +1,7 @@
 Public Class StartTests
     <Fact>
     Public Sub MainWindowOpensWithEnglishMenus()
-        Using form As New FrmTerminal()
-            form.Show()
-            Application.DoEvents()
+        Using form = OpenTerminal()
             Assert.Equal("&File", form.MnuFile.Text)
             Assert.Equal("&Connect Device...", form.MnuMBConnect.Text)
             Assert.Equal("&Tools", form.MenuTools.Text)

@@ -1,0 +1,54 @@
+''' <summary>
+''' Answers the modal dialogs that a job opens: while the action runs, each form that opens
+''' on top of the main window is handed to the answer, which fills it in and closes it.
+''' </summary>
+Module Dialogs
+    ''' <summary>Opens the main window as the program does, as the default instance of both kinds.</summary>
+    Friend Function OpenTerminal() As FrmTerminal
+        FrmTerminal.DefInstance = Nothing
+        Dim form = MB_Comm.My.MyProject.Forms.FrmTerminal
+        FrmTerminal.DefInstance = form
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    Friend Function Answering(action As Action, answer As Action(Of Form)) As List(Of String)
+        Dim seen As New List(Of String)
+        Dim handled As New HashSet(Of Form)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    If f.Modal AndAlso f.Visible AndAlso handled.Add(f) Then
+                        ' Mono's message box draws its text instead of holding it in a control.
+                        Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                        seen.Add(f.Text & "|" & If(message?.GetValue(f), "") & "|" & String.Join("|", AllTexts(f)))
+                        answer(f)
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return seen
+    End Function
+
+    Friend Function AllTexts(c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x.Text}.Concat(AllTexts(x)))
+    End Function
+
+    ''' <summary>Clicks the button with the given text on the form.</summary>
+    Friend Sub Click(f As Form, text As String)
+        Dim b = FindAll(f).OfType(Of Button).First(Function(x) x.Text.Replace("&", "") = text)
+        b.PerformClick()
+    End Sub
+
+    Friend Function FindAll(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(FindAll(x)))
+    End Function
+End Module
