@@ -1,0 +1,79 @@
+Imports System.Globalization
+
+Public Class ToolsTests
+    Private Shared Function LanguageItem(form As FrmTerminal, tag As Integer) As MenuItem
+        Return form.MenuLanguage.MenuItems.Cast(Of MenuItem).First(Function(m) CInt(m.Tag) = tag)
+    End Function
+
+    <Fact>
+    Public Sub ChosenLanguageIsCheckedAndKeptForTheNextStart()
+        Try
+            Using form = OpenTerminal()
+                LanguageItem(form, 1031).PerformClick()
+                Assert.True(LanguageItem(form, 1031).Checked)
+                Assert.False(LanguageItem(form, 1033).Checked)
+                Assert.Equal(1031, MBUtils.Options.InterfaceLanguage)
+                Assert.Equal("de", CultureInfo.DefaultThreadCurrentUICulture.TwoLetterISOLanguageName)
+            End Using
+            Using form = OpenTerminal()
+                Assert.True(LanguageItem(form, 1031).Checked)
+            End Using
+        Finally
+            MBUtils.Options.InterfaceLanguage = 0
+            CultureInfo.DefaultThreadCurrentUICulture = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WithNoSavedLanguageTheLocaleIsUsedOrEnglish()
+        Dim old = Environment.GetEnvironmentVariable("LC_ALL")
+        Try
+            MBUtils.Options.InterfaceLanguage = 0
+            Environment.SetEnvironmentVariable("LC_ALL", "fr_FR.UTF-8")
+            Using form = OpenTerminal()
+                Assert.True(LanguageItem(form, 1036).Checked)
+            End Using
+            ' A locale with no interface language falls back to English, with no item checked.
+            Environment.SetEnvironmentVariable("LC_ALL", "ja_JP.UTF-8")
+            Using form = OpenTerminal()
+                Assert.Equal(1033, InterfaceLanguage)
+                Assert.DoesNotContain(form.MenuLanguage.MenuItems.Cast(Of MenuItem), Function(m) m.Checked)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("LC_ALL", old)
+            CultureInfo.DefaultThreadCurrentUICulture = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LanguageTagsMapToNamesAndNeutralCultures()
+        Assert.Equal("Swedish", Utils.LanguageTagToName(1053))
+        Assert.Equal("sv", Utils.LanguageTagToCulture(1053).Name)
+        Assert.Equal("Chinese", Utils.LanguageTagToName(2052))
+        Assert.Equal("de", Utils.LanguageTagToCulture(1031).Name)
+        ' Tags with no language of their own fall back to English in both.
+        Assert.Equal("English", Utils.LanguageTagToName(1041))
+        Assert.Equal("en", Utils.LanguageTagToCulture(1041).Name)
+    End Sub
+
+    <Fact>
+    Public Sub ChosenTerminalFontIsKeptForTheNextStart()
+        Try
+            Using form = OpenTerminal()
+                Answering(Sub() form.MenuSelectFont.PerformClick(),
+                          Sub(f)
+                              ' The size list is the first list of the font dialog.
+                              Dim sizes = FindAll(f).OfType(Of ListBox).First()
+                              sizes.SelectedIndex = sizes.FindStringExact("14")
+                              Click(f, "OK")
+                          End Sub)
+                Assert.Equal(14, form.TxtTerm.Font.Size)
+            End Using
+            Using form = OpenTerminal()
+                Assert.Equal(14, form.TxtTerm.Font.Size)
+            End Using
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\MB-Comm", True).DeleteValue("Fonts", False)
+        End Try
+    End Sub
+End Class
