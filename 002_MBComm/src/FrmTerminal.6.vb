@@ -496,7 +496,14 @@ Partial Friend Class FrmTerminal
                 Dim newProcess = Process.Start(processStartInfo)
                 ' Waiting for input idle lets the adapter create its window before FindWindow
                 ' looks for it.
-                newProcess.WaitForInputIdle()
+                ' Mono's WaitForInputIdle returns at once, so there the window is waited for (10 s at most).
+                If Not newProcess.WaitForInputIdle() Then
+                    Dim waited As Integer = 0
+                    Do While waited < 10000 AndAlso Not newProcess.HasExited AndAlso NativeMethods.FindWindow(Nothing, "MB-Comm Network Adapter") = IntPtr.Zero
+                        Threading.Thread.Sleep(100)
+                        waited += 100
+                    Loop
+                End If
 
             Catch ex As Exception
                 Trace.WriteLine("ConnectViaInternetClicked ex= " + ex.Message)

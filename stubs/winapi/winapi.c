@@ -20,6 +20,7 @@
  *   FindWindow, FindWindowA
  *                          finds the X top-level window titled lpWindowName and
  *                          returns the handle Mono's Windows Forms uses for it.
+ *   GetKeyState            toggle state of Num Lock (key 144) from X.
  *   PostMessageA           sends an X ClientMessage of type
  *                          _SWF_PostMessageAtom, which Mono's Windows Forms
  *                          turns into a posted message for that window's
@@ -470,4 +471,26 @@ EXPORT unsigned int PostMessageA(unsigned int hwnd, unsigned int wMsg,
     if (x_end())           /* XSync: a BadWindow for a stale hwnd shows here */
         ok = 0;
     return ok ? 1u : 0u;
+}
+
+/* ------------------------------------------------------------------------ */
+/* user32: GetKeyState                                                      */
+/* ------------------------------------------------------------------------ */
+
+/* Only the toggle state (low bit) of VK_NUMLOCK (144) is given, from the X
+ * keyboard's Num Lock modifier; every other key reads as up and untoggled. */
+EXPORT short GetKeyState(int nVirtKey)
+{
+    short state = 0;
+    Display *d = x_begin();
+    if (d && nVirtKey == 144) {
+        Window root, child;
+        int rx, ry, wx, wy;
+        unsigned int mask = 0;
+        XQueryPointer(d, DefaultRootWindow(d), &root, &child, &rx, &ry, &wx, &wy, &mask);
+        if (mask & Mod2Mask)
+            state = 1;
+    }
+    x_end();
+    return state;
 }
