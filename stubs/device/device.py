@@ -195,9 +195,8 @@ class Log:
 # --------------------------------------------------------------------------------------------
 
 class Link:
-    """A byte pipe to the PC with an output queue; data to the PC goes out in writes of at
-    most 512 bytes, so that a {PC.} marker is not cut by the reader (TextParser.Parse loses a
-    marker cut across two reads)."""
+    """A byte pipe to the PC (the pty master or a TCP connection) with an output queue.
+    Output is dropped while the PC has the port closed."""
 
     def __init__(self, device, fd, kind):
         self.device = device
@@ -414,7 +413,7 @@ class Session:
         self.raw = bytearray()
         self.port = None                 # link name from the last accepted "pc <port> on"
         self.transfer = None             # dict(name, data, kind) between begin/fm and end
-        self.raw_mode = None             # "flash", "sound-headers", "sound" or "mimic"
+        self.raw_mode = None             # binary input: "flash", "sound-headers" or "sound"
         self.raw_buf = bytearray()
         self.raw_last = 0.0
         self.flash_candidates = []
@@ -436,8 +435,7 @@ class Session:
     # output -------------------------------------------------------------------------------
     def send(self, data):
         if self.alive:
-            self.dev.log("REPLY", bytes(data)) if len(data) <= 200 else self.dev.log(
-                "REPLY", "%d bytes" % len(data))
+            self.dev.log("REPLY", bytes(data) if len(data) <= 200 else "%d bytes" % len(data))
             self.link.queue(data)
 
     def send_later(self, delay, data):
@@ -451,11 +449,18 @@ class Session:
     def send_document(self, data, finish):
         """File content to the PC: line ends as CR LF (RedoLineFeeds drops a lone LF), NUL and
         chr(26) escaped as TextParser.Parse expects, in pieces that never cut a marker, then
-        (for pr) the finished marker on its own after a pause."""
+        (for pr) the finished marker on its own after a pause.
+
+        Over TCP (the internet route) the Network Adapter hands MB-Comm every byte as its own
+        message, and Parse, which works on one chunk at a time, would show a marker as text;
+        there the content goes out plain and the client's 5 s quiet timer ends the transfer."""
         text = re.sub(rb"\r\n|\r|\n", b"\r\n", bytes(data))
+        markers = self.link.kind != "tcp"
         pieces, cur = [], bytearray()
         for b in text:
-            if b == 0:
+            if not markers:
+                item = bytes([b])
+            elif b == 0:
                 item = PC_NUL
             elif b == 26:
                 item = PC_SUB
@@ -471,7 +476,7 @@ class Session:
         for p in pieces:
             self.send_later(delay, p)
             delay += 0.02
-        if finish:
+        if finish and markers:
             self.send_later(delay + 0.1, PC_FINISHED)
 
     # input --------------------------------------------------------------------------------
@@ -582,13 +587,6 @@ class Session:
         self.raw_buf += data[i:i + take]
         self.raw_last = now()
         i += take
-        # "foff" (sent on cancel) ends the binary phase without an answer
-        m = re.search(rb"\{\{?foff\}\}?$", bytes(self.raw_buf[-10:]))
-        if m:
-            self.dev.log("FLASH", "cancelled (foff) after %d bytes" % (len(self.raw_buf) - len(m.group(0))))
-            self.raw_mode = None
-            self.flash_candidates = []
-            return len(data) if i >= len(data) else i
         if self.raw_mode == "sound-headers" and len(self.raw_buf) >= 14:
             self.dev.log("FLASH", "sound headers", bytes(self.raw_buf))
             self.raw_mode = None
@@ -607,7 +605,7 @@ class Session:
                 self.sound_finish()
 
     def erase_then(self, after):
-        """The erase after "flash": --erase-steps progress bytes (1) spaced --erase-time apart,
+        """The erase after "flash": --erase-steps progress bytes (1) spread over --erase-time,
         then the "erased" byte (2). Each state byte goes out on its own after a pause, as the
         client keeps only the first byte of each read."""
         steps = self.dev.a.erase_steps
@@ -624,11 +622,26 @@ class Session:
                     after()
         self.dev.at(step * (steps + 1), done)
 
+    def cancelled(self):
+        """A cancel on the PC sends "foff" (HandleFileSentOrCancelled) while the stand-in is
+        still taking binary: a transfer that ends in it, and is not complete, is dropped
+        without an answer."""
+        m = re.search(rb"\{\{?foff\}\}?$", bytes(self.raw_buf[-10:]))
+        if not m:
+            return False
+        self.dev.log("FLASH", "cancelled (foff) after %d bytes" % (len(self.raw_buf) - len(m.group(0))))
+        self.raw_mode = None
+        self.flash_candidates = []
+        self.vch = None
+        return True
+
     def flash_finish(self):
         data = bytes(self.raw_buf)
-        self.raw_mode = None
         total = sum(data) % 256
         ok = [(s, c) for s, c in self.flash_candidates if s == len(data) and c == total]
+        if not ok and self.cancelled():
+            return
+        self.raw_mode = None
         self.flash_candidates = []
         if ok:
             self.dev.flash_image = data
@@ -643,6 +656,8 @@ class Session:
         self.vch = None
 
     def sound_finish(self):
+        if self.cancelled():
+            return
         data = bytes(self.raw_buf)
         self.raw_mode = None
         self.dev.flash_image = data
@@ -653,9 +668,12 @@ class Session:
     def save_flash(self, data):
         if self.dev.a.flash_out:
             tmp = self.dev.a.flash_out + ".tmp"
-            with open(tmp, "wb") as f:
-                f.write(data)
-            os.replace(tmp, self.dev.a.flash_out)
+            try:
+                with open(tmp, "wb") as f:
+                    f.write(data)
+                os.replace(tmp, self.dev.a.flash_out)
+            except OSError as e:
+                self.dev.log("FLASH", "cannot save %s: %s" % (self.dev.a.flash_out, e))
 
     # commands -----------------------------------------------------------------------------
     def command(self, body, raw):
@@ -813,7 +831,8 @@ class Session:
 
     def cmd_report(self, kw):
         """reportc ... (old firmware; RepAllCmd's text form): one setting a line. CODE must be
-        the first line; the line after TOP is skipped by the client."""
+        the first line (the client looks for the first CR of the whole reply after it); the
+        client skips the line after TOP unread, hence BOTTOM there."""
         d = self.dev
         s = {"reportc": d.settings, "reports": d.saved, "reportd": d.factory}[kw]
         tables = {0: "STANDARD ITALIAN", 1: "STANDARD NABCC", 2: "STANDARD UK",
@@ -824,7 +843,7 @@ class Session:
                  "RIGHT MARGIN %d" % s.right, "LEFT MARGIN %d" % s.left,
                  "CHAR PITCH %d.%d" % divmod(s.pitch5 * 5, 10),
                  "FORM LENGTH %d" % s.form, "PAGE LENGTH %d" % s.page,
-                 "LINE SPACING %d" % s.line, "TOP MARGIN %d" % s.top, "", ""]
+                 "LINE SPACING %d" % s.line, "TOP MARGIN %d" % s.top, "BOTTOM MARGIN 1"]
         names = ("S1", "S2", "USB")
         for i, p in enumerate(("cs", "ss", "usb")):
             lines.append("ROUTING %s %s%s%s" % (names[i], "ON" if d.routes.get(p) else "OFF",
@@ -866,7 +885,8 @@ class Session:
         data = d.files.get(name)
         if data is None:
             d.log("PRINT", name, "no such file")
-            self.send_later(0.1, PC_FINISHED)
+            if self.link.kind != "tcp":
+                self.send_later(0.1, PC_FINISHED)
             return
         if d.embossing:
             d.log("EMBOSS", name, data)
@@ -1021,10 +1041,11 @@ def parse_args(argv):
     p = argparse.ArgumentParser(
         description="Stand-in for the braille embosser (or, with --mimic, the Mimic) on a "
                     "pseudo-terminal listed in Mono's registry; not the real device.")
-    p.add_argument("--name", default="\\Device\\StandIn0",
+    p.add_argument("--name",
                    help="registry value name under HKLM\\Hardware\\Devicemap\\Serialcomm "
-                        "(default \\Device\\StandIn0; a name ending in slab/sila/vcp... makes "
-                        "PortSelect show it as the USB bridge)")
+                        "(default \\Device\\StandIn0, \\Device\\StandIn1 with --mimic; a "
+                        "last part starting slab/sila/vcp makes PortSelect show the port as the "
+                        "USB bridge, serial/com as a plain port)")
     p.add_argument("--mode", default="normal",
                    help="normal, test-sounds, test-software, program-software, program-sounds "
                         "or boot-loader (also the client's names: TestSounds, Bload, ...)")
@@ -1087,6 +1108,8 @@ def parse_args(argv):
         a.link = tuple(x.strip().lower() for x in a.link.split(",") if x.strip())
     if len(a.version) != 7:
         p.error("--version must have 7 characters")
+    if a.name is None:
+        a.name = "\\Device\\StandIn1" if a.mimic else "\\Device\\StandIn0"
     if a.no_pty and a.tcp is None:
         p.error("--no-pty needs --tcp")
     return a
@@ -1122,7 +1145,11 @@ def main(argv=None):
             if not a.no_registry:
                 store = a.registry or os.environ.get("MONO_REGISTRY_PATH") or "/etc/mono/registry"
                 reg = MonoRegistryValue(store, a.name, pty.path)
-                reg.write()
+                try:
+                    reg.write()
+                except OSError as e:
+                    sys.stderr.write("device: cannot list the port in %s: %s\n" % (store, e))
+                    reg = None
         port = None
         if a.tcp is not None:
             listener = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
