@@ -52,3 +52,21 @@ Module Dialogs
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(FindAll(x)))
     End Function
 End Module
+
+Module Connection
+    ''' <summary>Device > Connect, choosing the stand-in's port and confirming the check dialog.</summary>
+    Friend Function Connect(form As FrmTerminal, device As StandInDevice) As List(Of String)
+        Return Answering(Sub() form.MnuMBConnect.PerformClick(),
+            Sub(f)
+                If TypeOf f Is PortSelect Then
+                    Dim ports = CType(f, PortSelect).PortSelectionCombo
+                    ports.SelectedIndex = ports.FindString(device.Port & " ")
+                    Click(f, "OK")
+                ElseIf TypeOf f Is FrmCheck Then
+                    Click(f, "Continue")
+                Else
+                    Click(f, "OK")
+                End If
+            End Sub)
+    End Function
+End Module

@@ -1,0 +1,42 @@
+''' <summary>
+''' Starts the device stand-in (stubs/device/device.py) on a pseudo-terminal listed in the Mono
+''' registry store that the test run uses, and stops it again.
+''' </summary>
+Friend Class StandInDevice
+    Implements IDisposable
+
+    Private ReadOnly process As Process
+    Friend ReadOnly Port As String
+    Friend ReadOnly LogFile As String = Path.GetTempFileName()
+
+    Friend Sub New(ParamArray options As String())
+        Dim root = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(root, "stubs"))
+            root = Path.GetDirectoryName(root.TrimEnd("/"c))
+        Loop
+        Dim ready = Path.GetTempFileName()
+        File.Delete(ready)
+        Dim args = $"""{Path.Combine(root, "stubs", "device", "device.py")}"" --ready-file ""{ready}"" --log ""{LogFile}"" " & String.Join(" ", options)
+        process = Process.Start(New ProcessStartInfo("python3", args) With {.UseShellExecute = False})
+        Dim waited = 0
+        Do Until File.Exists(ready) AndAlso File.ReadAllText(ready).Contains(vbLf)
+            Threading.Thread.Sleep(50)
+            waited += 50
+            If waited > 10000 Then Throw New TimeoutException("device stand-in did not start")
+        Loop
+        Port = File.ReadAllLines(ready)(0)
+        File.Delete(ready)
+    End Sub
+
+    ''' <summary>What the stand-in logged of one kind (CMD, REPLY, STORE, EMBOSS, ...).</summary>
+    Friend Function Logged(kind As String) As List(Of String)
+        Return File.ReadAllLines(LogFile).Where(Function(l) l.StartsWith(kind & vbTab)).
+            Select(Function(l) l.Substring(kind.Length + 1)).ToList()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        process.Kill()
+        process.WaitForExit()
+        File.Delete(LogFile)
+    End Sub
+End Class
