@@ -411,7 +411,12 @@ Partial Friend Class FrmTerminal
     End Sub
     Private Sub MnuPortSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuPortSettings.Click
         Dim portSettings As New FrmPortProperty()
-        portSettings.Show(Me)
+        ' The dialog reads and changes the rate in the parameters it is given; the rate chosen is
+        ' kept as the connect dialog keeps it.
+        Dim pp As New PortParameters With {.PortName = AxMSCom.PortName, .BaudRate = AxMSCom.BaudRate}
+        portSettings.ShowDialog(Me, pp)
+        AxMSCom.BaudRate = pp.BaudRate
+        MBUtils.Options.Caltelio.Port.BaudRate = pp.BaudRate
     End Sub
 
     Private Sub LanguageChange(ByVal sender As System.Object, ByVal e As System.Windows.Forms.InputLanguageChangedEventArgs) Handles Me.InputLanguageChanged

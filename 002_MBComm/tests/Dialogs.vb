@@ -24,7 +24,9 @@ Module Dialogs
                         ' Mono's message box draws its text instead of holding it in a control.
                         Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                         seen.Add(f.Text & "|" & If(message?.GetValue(f), "") & "|" & String.Join("|", AllTexts(f)))
-                        answer(f)
+                        ' Answered after this tick, so that a dialog opened by the answer gets its own.
+                        Dim shown = f
+                        f.BeginInvoke(New Action(Sub() answer(shown)))
                     End If
                 Next
             End Sub
@@ -55,12 +57,16 @@ End Module
 
 Module Connection
     ''' <summary>Device > Connect, choosing the stand-in's port and confirming the check dialog.</summary>
-    Friend Function Connect(form As FrmTerminal, device As StandInDevice) As List(Of String)
+    Friend Function Connect(form As FrmTerminal, device As StandInDevice, Optional baudRate As String = Nothing) As List(Of String)
         Return Answering(Sub() form.MnuMBConnect.PerformClick(),
             Sub(f)
                 If TypeOf f Is PortSelect Then
                     Dim ports = CType(f, PortSelect).PortSelectionCombo
                     ports.SelectedIndex = ports.FindString(device.Port & " ")
+                    If baudRate IsNot Nothing Then Click(f, "Settings")
+                    Click(f, "OK")
+                ElseIf TypeOf f Is FrmPortProperty Then
+                    CType(f, FrmPortProperty).SpeedCombo.Text = baudRate
                     Click(f, "OK")
                 ElseIf TypeOf f Is FrmCheck Then
                     Click(f, "Continue")
