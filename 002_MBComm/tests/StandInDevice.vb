@@ -7,16 +7,23 @@ Friend Class StandInDevice
 
     Private ReadOnly process As Process
     Friend ReadOnly Port As String
+    ''' <summary>The TCP port, when started with --tcp.</summary>
+    Friend ReadOnly TcpPort As String
     Friend ReadOnly LogFile As String = Path.GetTempFileName()
 
-    Friend Sub New(ParamArray options As String())
+    ''' <summary>The repository's stubs folder.</summary>
+    Friend Shared Function StubsFolder() As String
         Dim root = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(root, "stubs"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
+        Return Path.Combine(root, "stubs")
+    End Function
+
+    Friend Sub New(ParamArray options As String())
         Dim ready = Path.GetTempFileName()
         File.Delete(ready)
-        Dim args = $"""{Path.Combine(root, "stubs", "device", "device.py")}"" --ready-file ""{ready}"" --log ""{LogFile}"" " & String.Join(" ", options)
+        Dim args = $"""{Path.Combine(StubsFolder(), "device", "device.py")}"" --ready-file ""{ready}"" --log ""{LogFile}"" " & String.Join(" ", options)
         process = Process.Start(New ProcessStartInfo("python3", args) With {.UseShellExecute = False})
         Dim waited = 0
         Do Until File.Exists(ready) AndAlso File.ReadAllText(ready).Contains(vbLf)
@@ -25,6 +32,7 @@ Friend Class StandInDevice
             If waited > 10000 Then Throw New TimeoutException("device stand-in did not start")
         Loop
         Port = File.ReadAllLines(ready)(0)
+        TcpPort = File.ReadAllLines(ready).ElementAtOrDefault(1)
         File.Delete(ready)
     End Sub
 
@@ -35,8 +43,8 @@ Friend Class StandInDevice
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If process.HasExited Then Return
         process.Kill()
         process.WaitForExit()
-        File.Delete(LogFile)
     End Sub
 End Class
