@@ -200,7 +200,7 @@ Partial Friend Class FrmTerminal
             ' links use 128.
             CurrentBufferSize = If(BufferSize = 0, If(MBUtils.Options.Caltelio.Port.USBReliableTransfer, 4, 128), BufferSize) 'Special kludge if USBReliableTransfer is on
         Else
-            If ConnectionType = MBConnectionType.ProgramSoftware And VersionConflict() Then
+            If ConnectionType = MBConnectionType.ProgramSoftware AndAlso VersionConflict() Then
                 Exit Sub
             End If
             If Not BootLoad Then
@@ -240,8 +240,6 @@ Partial Friend Class FrmTerminal
                     CurrentBufferSize = If(BufferSize = 0, 512, BufferSize)
                 End If
             Else
-                flash_wait = 0
-                Trace.WriteLine(String.Format("flash_wait = {0:d} - 7", flash_wait))
                 NoFile = True
             End If
         End If
