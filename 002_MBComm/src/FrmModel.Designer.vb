@@ -32,11 +32,13 @@ Partial Class FrmModel
         '
         'SerialNumberLabel
         '
+        Me.SerialNumberLabel.Font = New System.Drawing.Font("Arial", 10.2!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.SerialNumberLabel.Location = New System.Drawing.Point(13, 13)
         Me.SerialNumberLabel.Size = New System.Drawing.Size(134, 19)
         '
         'SerialNumberBox
         '
+        Me.SerialNumberBox.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.SerialNumberBox.BackColor = System.Drawing.SystemColors.Info
         Me.SerialNumberBox.Location = New System.Drawing.Point(27, 39)
         Me.SerialNumberBox.ReadOnly = True
@@ -45,11 +47,13 @@ Partial Class FrmModel
         '
         'VersionLabel
         '
+        Me.VersionLabel.Font = New System.Drawing.Font("Arial", 10.2!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.VersionLabel.Location = New System.Drawing.Point(173, 13)
         Me.VersionLabel.Size = New System.Drawing.Size(120, 19)
         '
         'VersionBox
         '
+        Me.VersionBox.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.VersionBox.BackColor = System.Drawing.SystemColors.Info
         Me.VersionBox.Location = New System.Drawing.Point(187, 39)
         Me.VersionBox.ReadOnly = True
@@ -58,19 +62,21 @@ Partial Class FrmModel
         '
         'LicenseNumberLabel
         '
+        Me.LicenseNumberLabel.Font = New System.Drawing.Font("Arial", 10.2!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LicenseNumberLabel.Location = New System.Drawing.Point(13, 76)
         Me.LicenseNumberLabel.Size = New System.Drawing.Size(287, 19)
         '
         'LicenseNumberBox
         '
+        Me.LicenseNumberBox.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LicenseNumberBox.Location = New System.Drawing.Point(27, 100)
         Me.LicenseNumberBox.Size = New System.Drawing.Size(273, 26)
         Me.LicenseNumberBox.TabIndex = 0
         '
         'ConfirmButton
         '
-        Me.ConfirmButton.Location = New System.Drawing.Point(73, 140)
-        Me.ConfirmButton.Size = New System.Drawing.Size(74, 28)
+        Me.ConfirmButton.Location = New System.Drawing.Point(47, 140)
+        Me.ConfirmButton.Size = New System.Drawing.Size(100, 28)
         Me.ConfirmButton.TabIndex = 1
         Me.ConfirmButton.Text = "&OK"
         '
