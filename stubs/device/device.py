@@ -919,14 +919,14 @@ class Session:
 
     def cmd_vch(self, kw, arg):
         """VCH / VCH1 in boot mode: <file name (7)><serial or licence><hardware letter>
-        [<language digit> for VCH1]. A software update (the device's own serial) is accepted
+        [<language digit> on MB25C]. A software update (the device's own serial) is accepted
         with 4. A model upgrade (the device's current version followed by a licence number
         that is not its serial, HandleModelUpdate) is always refused with 5: the stand-in is
         the licence authority and grants none."""
         d = self.dev
         head = arg.rstrip()
         lang = None
-        if kw == "vch1" and head:
+        if head[-1:].isdigit():
             lang, head = head[-1], head[:-1]
         hw, head = (head[-1], head[:-1]) if head else ("", "")
         if head.endswith(d.serial) and len(head) > len(d.serial):
