@@ -58,16 +58,13 @@ namespace MBUtils
         }
 
         /// <summary>
-        /// CreateSubKey creates the branch if it is missing and opens it for writing.
+        /// Written through the cached key, which creates the branch if it is missing. Under Mono a
+        /// second CreateSubKey of the branch shares the cached key's handle, so closing it would
+        /// close the cached key too.
         /// </summary>
         private static void SetValue(string name, object value)
         {
-            RegistryKey key = Registry.CurrentUser.CreateSubKey(MBCOMM_REGISTRY_KEY_NAME);
-            if (key != null)
-            {
-                key.SetValue(name, value);
-                key.Close();
-            }
+            RegistryKey.SetValue(name, value);
         }
 
         public static int InterfaceLanguage
