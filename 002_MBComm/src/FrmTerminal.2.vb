@@ -324,11 +324,11 @@ Partial Friend Class FrmTerminal
         Public Sub MnuClearScreen_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MnuClearScreen.Click
             If Not ScreenSaved Then
                 Dim answer As MsgBoxResult = MsgBox(My.Resources.Strings.SaveDisplayQuestion, MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question, My.Resources.Strings.ClearDisplayWindow)
-                ' Yes saves first and then clears. No clears without saving. Cancel keeps the
-                ' text.
+                ' Yes saves first and clears once saved; a save that is cancelled or fails keeps
+                ' the text. No clears without saving. Cancel keeps the text.
                 If answer = MsgBoxResult.Yes Then
                     SaveScreenClicked(MnuSaveScreen, New EventArgs())
-                    If answer = MsgBoxResult.Cancel Then Exit Sub
+                    If Not ScreenSaved Then Exit Sub
                 ElseIf answer = MsgBoxResult.Cancel Then
                     Exit Sub
                 End If
