@@ -6,6 +6,20 @@ Module Dialogs
     ''' <summary>Opens the main window as the program does, as the default instance of both kinds.</summary>
     Friend Function OpenTerminal() As FrmTerminal
         FrmTerminal.DefInstance = Nothing
+        ' Each test starts from the program's state at its start: Module1's fields are all
+        ' initialised to their defaults, FileHandler's as declared.
+        For Each field In GetType(MB_Comm.Module1).GetFields(Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+            If field.IsLiteral OrElse field.IsInitOnly Then Continue For
+            Dim value = field.GetValue(Nothing)
+            If TypeOf value Is Array Then
+                Array.Clear(CType(value, Array), 0, CType(value, Array).Length)
+            Else
+                field.SetValue(Nothing, If(field.FieldType.IsValueType, Activator.CreateInstance(field.FieldType), Nothing))
+            End If
+        Next
+        FileHandler.CurrentEncoding = MBComm.CodePage.WesternEuropean
+        FileHandler.ForwardTranslation = False
+        FileHandler.LastForward = 0
         Dim form = MB_Comm.My.MyProject.Forms.FrmTerminal
         FrmTerminal.DefInstance = form
         form.Show()
