@@ -19,7 +19,9 @@ namespace MBUtils
         private const string MB_REGISTRY_KEY_NAME = "Caltelio";
         /// <summary>
         /// This handle is opened with write access on first use and kept for the life of the
-        /// process. Callers must not close it, or the cache would hand out a closed key.
+        /// process. Callers must not close it, or the cache would hand out a closed key. GetValue
+        /// and SetValue leave their own handles to the key open too: under Mono, closing any
+        /// handle to a key closes this one as well.
         /// </summary>
         private static RegistryKey MBCommKey;
 
@@ -51,7 +53,6 @@ namespace MBUtils
             if (key != null)
             {
                 object o = key.GetValue(name);
-                key.Close();
                 return o;
             }
             return null;
@@ -66,7 +67,6 @@ namespace MBUtils
             if (key != null)
             {
                 key.SetValue(name, value);
-                key.Close();
             }
         }
 
