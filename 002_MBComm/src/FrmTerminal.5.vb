@@ -592,7 +592,13 @@ Partial Friend Class FrmTerminal
             Do
                 Err.Clear()
                 DataAfterParsing = TextParser.ClearTextForDisplay(DataAfterParsing)
-                FileHandler.AppendTextToFile(filename, DataAfterParsing)
+                ' A boot-mode (binary) file is kept byte for byte: Asc undoes the Chr that built
+                ' the text.
+                If BootVersion Then
+                    SaveBytesToFile(DataAfterParsing.Select(Function(c) CByte(Asc(c))).ToArray(), filename)
+                Else
+                    FileHandler.AppendTextToFile(filename, DataAfterParsing)
+                End If
                 If Err.Number <> 0 Then
                     Res = MsgBox(ErrorToString(), MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical)
                     If Res = MsgBoxResult.Cancel Then
