@@ -246,6 +246,7 @@ class PtyLink(Link):
         # link is "closed" and polled until the port is opened again.
         self.open = False
         self.next_probe = 0.0
+        self.kept_transfer = None
 
     def probe(self):
         """While no program has the slave open, try a read every 0.1 s."""
@@ -270,10 +271,14 @@ class PtyLink(Link):
         self.open = True
         self.device.log("PORT", "opened", self.path)
         self.session = self.device.new_session(self)
+        # A serial line has no close: a file transfer begun before the PC reopened its port
+        # (EmbossFile does, after "begin") goes on in the new session.
+        self.session.transfer, self.kept_transfer = self.kept_transfer, None
 
     def closed(self):
         """The program closed the port: drop what was still queued both ways, so a new open
-        starts clean (a pty keeps unread bytes across close and open)."""
+        starts clean (a pty keeps unread bytes across close and open); an open file transfer
+        is kept for it."""
         self.open = False
         self.out.clear()
         try:
@@ -281,6 +286,7 @@ class PtyLink(Link):
         except termios.error:
             pass
         if self.session:
+            self.kept_transfer = self.session.transfer
             self.session.close()
             self.session = None
         self.next_probe = now() + 0.1
