@@ -19,7 +19,9 @@ namespace MBUtils
         private const string MB_REGISTRY_KEY_NAME = "Caltelio";
         /// <summary>
         /// This handle is opened with write access on first use and kept for the life of the
-        /// process. Callers must not close it, or the cache would hand out a closed key.
+        /// process. Callers must not close it, or the cache would hand out a closed key. GetValue
+        /// and SetValue leave their own handles to the key open too: under Mono, closing any
+        /// handle to a key closes this one as well.
         /// </summary>
         private static RegistryKey MBCommKey;
 
@@ -51,20 +53,21 @@ namespace MBUtils
             if (key != null)
             {
                 object o = key.GetValue(name);
-                key.Close();
                 return o;
             }
             return null;
         }
 
         /// <summary>
-        /// Written through the cached key, which creates the branch if it is missing. Under Mono a
-        /// second CreateSubKey of the branch shares the cached key's handle, so closing it would
-        /// close the cached key too.
+        /// CreateSubKey creates the branch if it is missing and opens it for writing.
         /// </summary>
         private static void SetValue(string name, object value)
         {
-            RegistryKey.SetValue(name, value);
+            RegistryKey key = Registry.CurrentUser.CreateSubKey(MBCOMM_REGISTRY_KEY_NAME);
+            if (key != null)
+            {
+                key.SetValue(name, value);
+            }
         }
 
         public static int InterfaceLanguage
