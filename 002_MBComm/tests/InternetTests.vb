@@ -1,13 +1,4 @@
 Public Class InternetTests
-    ''' <summary>Pumps the window's messages until the condition holds (the adapter talks by window messages).</summary>
-    Private Shared Sub WaitFor(condition As Func(Of Boolean), seconds As Integer)
-        Dim until = Date.Now.AddSeconds(seconds)
-        Do Until condition() OrElse Date.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
     <Fact>
     Public Sub ConnectViaInternetThroughTheNetworkAdapter()
         Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -32,6 +23,18 @@ Public Class InternetTests
                 Assert.True(form.MnuMBInternetDisconnect.Enabled)
                 Assert.Equal(3, mbEmulatorMode)
                 Assert.Contains("pc usb on", device.Logged("CMD"))
+
+                ' Typing in chat mode and the device directory go over the same route.
+                TerminalTests.ChatMode(form)
+                TerminalTests.Type(form, "Hi")
+                Assert.True(WaitFor(Function() device.Logged("TEXT").Count = 2, 10))
+                TerminalTests.ChatMode(form)
+                Dim listed As String() = Nothing
+                Answering(Sub() form.MnuMBMemory.PerformClick(), MemoryTests.AfterLoad(
+                    Sub(f)
+                        If TypeOf f Is MBDirView Then listed = MemoryTests.Listed(f) : Click(f, "Exit") Else Click(f, "OK")
+                    End Sub))
+                Assert.NotEmpty(listed)
 
                 form.MnuMBInternetDisconnect.PerformClick()
                 WaitFor(Function() device.Logged("TCP").Contains("closed"), 10)

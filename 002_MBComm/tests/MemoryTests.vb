@@ -27,7 +27,7 @@ Public Class MemoryTests
         Return $"--files ""{folder}"""
     End Function
 
-    Private Shared Function Listed(f As Form) As String()
+    Friend Shared Function Listed(f As Form) As String()
         Return FindAll(f).OfType(Of ListBox).First().Items.Cast(Of String).Select(Function(s) String.Join(" ", s.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))).ToArray()
     End Function
 
@@ -35,7 +35,7 @@ Public Class MemoryTests
     ''' MBDirView reads the directory from the device while it loads, pumping messages, so an answer
     ''' that comes during the load waits for its end (a Load handler added after the form's own).
     ''' </summary>
-    Private Shared Function AfterLoad(answer As Action(Of Form)) As Action(Of Form)
+    Friend Shared Function AfterLoad(answer As Action(Of Form)) As Action(Of Form)
         Dim loaded = False
         Dim view = MBDirView.Instance
         AddHandler view.Load, Sub() loaded = True
@@ -54,14 +54,6 @@ Public Class MemoryTests
                 End Sub
         Return later
     End Function
-
-    Private Shared Sub WaitFor(done As Func(Of Boolean))
-        Dim until = Date.Now.AddSeconds(30)
-        Do Until done() OrElse Date.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
 
     <Fact>
     Public Sub MemoryDialogListsDeletesUndeletesRenamesAndDeletesAll()

@@ -17,7 +17,7 @@ Public Class TerminalTests
         Raise(form.TxtTerm, "OnKeyUp", New KeyEventArgs(k))
     End Sub
 
-    Private Shared Sub Type(form As FrmTerminal, text As String)
+    Friend Shared Sub Type(form As FrmTerminal, text As String)
         For Each ch In text
             Key(form, CType(Asc(Char.ToUpper(ch)), Keys), ch)
         Next
@@ -39,15 +39,6 @@ Public Class TerminalTests
         Raise(form.TxtTerm, "OnKeyPress", New KeyPressEventArgs(Chr(CInt(digits) Mod 256)))
     End Sub
 
-    Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
-        Dim until = Date.Now.AddSeconds(5)
-        Do Until condition() OrElse Date.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return condition()
-    End Function
-
     ''' <summary>Waits for the stand-in to have taken the typed text, logged as bytes (b'...').</summary>
     Private Shared Sub AssertTyped(expected As String, device As StandInDevice)
         Dim typed = Function() String.Concat(device.Logged("TEXT").Select(Function(t) t.Substring(2, t.Length - 3)))
@@ -56,7 +47,7 @@ Public Class TerminalTests
     End Sub
 
     ''' <summary>File > Chat Mode, choosing the encoding in the dialog that comes first.</summary>
-    Private Shared Function ChatMode(form As FrmTerminal, Optional encoding As String = "Western European") As List(Of String)
+    Friend Shared Function ChatMode(form As FrmTerminal, Optional encoding As String = "Western European") As List(Of String)
         Return Answering(Sub() form.MnuChatMode.PerformClick(),
             Sub(f)
                 Dim combo = FindAll(f).OfType(Of ComboBox).First()
