@@ -66,7 +66,8 @@ namespace MBUtils
             if (key != null)
             {
                 key.SetValue(name, value);
-                key.Close();
+                // Left open: under Mono the keys opened for writing on one path share a handle, so
+                // closing this one would also close the cached MBCommKey used by Mimic and Caltelio.
             }
         }
 

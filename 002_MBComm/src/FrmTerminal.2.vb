@@ -382,6 +382,8 @@ Partial Friend Class FrmTerminal
             If mimicOn Then
                 alertResponse = MsgBox(My.Resources.Strings.PressSendOnMimicAlert, MsgBoxStyle.OkOnly, My.Resources.Strings.DisplayFileFromMimic)
                 MimicDisplay = True
+                ' As MBDirView does for a device file: the screen takes the text only when writable.
+                TxtTerm.ReadOnly = False
                 MnuMimicDisconnect.Enabled = False
                 ' In mimic mode the transfer is started on the mimic, and Timer4 gives it 30000
                 ' ms.

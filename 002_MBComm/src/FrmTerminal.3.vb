@@ -840,7 +840,7 @@ LabelEndFontChange:
 					
 					MnuDisplayFile.Text = My.Resources.Strings.DisplayFileFromMimicDots
 					
-					MnuSendText.Text = My.Resources.Strings.SendTextFileToDeviceDots
+					MnuSendText.Text = My.Resources.Strings.SendTextFileToMimicDots
 					
 					MnuReceiveFile.Enabled = True
 					

@@ -296,8 +296,9 @@ Partial Friend Class FrmTerminal
             End If
 
 			FilTitle = "Text File(*.TXT)|*.txt"
-			Replay = ReceiveFileName.ToLower
-			pos = ReceiveFileName.Length
+			' LCase and Len read Nothing as "": a receive from the Mimic has no device file name.
+			Replay = LCase(ReceiveFileName)
+			pos = Len(ReceiveFileName)
 			
             ' The extension check needs at least a one-character name plus ".xxx". Shorter names
             ' just get ".txt".

@@ -113,7 +113,8 @@ Partial Friend Class FrmTerminal
                     MnuMBDisconnect.Enabled = True
                 End If
             Else
-                MnuMimicDisconnect.Enabled = False
+                ' The Mimic stays connected after its display, so it can be disconnected again.
+                MnuMimicDisconnect.Enabled = True
             End If
 
             MainToolbar.Buttons("buttonDisplayFile").Enabled = True

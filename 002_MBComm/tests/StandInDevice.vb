@@ -39,4 +39,9 @@ Friend Class StandInDevice
         process.WaitForExit()
         File.Delete(LogFile)
     End Sub
+
+    ''' <summary>The Mimic's send key: the stand-in sends its current file (SIGUSR1).</summary>
+    Friend Sub PressSend()
+        Process.Start("kill", "-USR1 " & process.Id).WaitForExit()
+    End Sub
 End Class
