@@ -47,4 +47,9 @@ Friend Class StandInDevice
         process.Kill()
         process.WaitForExit()
     End Sub
+
+    ''' <summary>The Mimic's send key: the stand-in sends its current file (SIGUSR1).</summary>
+    Friend Sub PressSend()
+        Process.Start("kill", "-USR1 " & process.Id).WaitForExit()
+    End Sub
 End Class
