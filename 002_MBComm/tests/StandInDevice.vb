@@ -5,7 +5,7 @@
 Friend Class StandInDevice
     Implements IDisposable
 
-    Private ReadOnly process As Process
+    Private ReadOnly process As Diagnostics.Process
     Friend ReadOnly Port As String
     ''' <summary>The TCP port, when started with --tcp.</summary>
     Friend ReadOnly TcpPort As String
@@ -50,6 +50,6 @@ Friend Class StandInDevice
 
     ''' <summary>The Mimic's send key: the stand-in sends its current file (SIGUSR1).</summary>
     Friend Sub PressSend()
-        Process.Start("kill", "-USR1 " & process.Id).WaitForExit()
+        Diagnostics.Process.Start("kill", "-USR1 " & process.Id).WaitForExit()
     End Sub
 End Class
