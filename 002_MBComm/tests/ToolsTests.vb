@@ -71,6 +71,12 @@ Public Class ToolsTests
             End Using
             Using form = OpenTerminal()
                 Assert.Equal(14, form.TxtTerm.Font.Size)
+                ' A font of the braille font list sets the terminal font at the same size; no
+                ' installed font here has "braille" in its name, so the item is made as Load makes it.
+                Dim item As New MenuItem("DejaVu Sans Mono")
+                form.GetType().GetMethod("MenuItemFontName_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {item, EventArgs.Empty})
+                Assert.Equal(("DejaVu Sans Mono", 14.0F), (form.TxtTerm.Font.Name, form.TxtTerm.Font.Size))
+                Assert.StartsWith("DejaVu Sans Mono", MBUtils.Options.TerminalFont)
             End Using
         Finally
             Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\MB-Comm", True).DeleteValue("Fonts", False)
