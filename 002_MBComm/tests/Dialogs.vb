@@ -74,15 +74,24 @@ Module Dialogs
         b.PerformClick()
     End Sub
 
+    ''' <summary>Mono's file dialog: types the path in its file name box and clicks Open or Save.</summary>
+    Friend Sub ChooseFile(f As Form, path As String, button As String)
+        FindAll(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        Click(f, button)
+    End Sub
+
     Friend Function FindAll(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(FindAll(x)))
     End Function
 End Module
 
 Module Connection
-    ''' <summary>Device > Connect, choosing the stand-in's port and confirming the check dialog.</summary>
-    Friend Function Connect(form As FrmTerminal, device As StandInDevice, Optional baudRate As String = Nothing) As List(Of String)
-        Return Answering(Sub() form.MnuMBConnect.PerformClick(),
+    ''' <summary>
+    ''' Device > Connect (or another connect action), choosing the stand-in's port and confirming
+    ''' the check dialog.
+    ''' </summary>
+    Friend Function Connect(form As FrmTerminal, device As StandInDevice, Optional baudRate As String = Nothing, Optional connectAction As Action = Nothing) As List(Of String)
+        Return Answering(If(connectAction, Sub() form.MnuMBConnect.PerformClick()),
             Sub(f)
                 If TypeOf f Is PortSelect Then
                     Dim ports = CType(f, PortSelect).PortSelectionCombo

@@ -109,12 +109,6 @@ Public Class MemoryTests
         End Using
     End Sub
 
-    ''' <summary>Answers the file dialog with the given path.</summary>
-    Private Shared Sub FileAs(f As Form, target As String, Optional button As String = "Save")
-        FindAll(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = target
-        Click(f, button)
-    End Sub
-
     <Fact>
     Public Sub ReceiveFileSavesTheDeviceTextFile()
         Dim target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".brl")
@@ -122,7 +116,7 @@ Public Class MemoryTests
             Connect(form, device)
             Dim dialogs = Answering(Sub() form.MnuReceiveFile.PerformClick(), AfterLoad(
                 Sub(f)
-                    If TypeOf f Is MBDirView Then Click(f, "OK") Else FileAs(f, target)
+                    If TypeOf f Is MBDirView Then Click(f, "OK") Else ChooseFile(f, target, "Save")
                 End Sub))
             Assert.Equal("ROSE" & vbCrLf & "SICK", File.ReadAllText(target))
             ' The name offered keeps the device file's braille extension and filter.
@@ -137,7 +131,7 @@ Public Class MemoryTests
         Dim target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".bin")
         Using device As New StandInDevice("--family old --mode test-software --serial 8765ABCD"), form = OpenTerminal()
             Connect(form, device)
-            Answering(Sub() form.MnuReceiveFile.PerformClick(), Sub(f) FileAs(f, target))
+            Answering(Sub() form.MnuReceiveFile.PerformClick(), Sub(f) ChooseFile(f, target, "Save"))
             Dim saved = File.ReadAllBytes(target)
             ' The stand-in's memory image: version, serial and hardware letter, then FF up to 256.
             Assert.Equal(256, saved.Length)
@@ -159,7 +153,7 @@ Public Class MemoryTests
                     If TypeOf f Is ForwardTranslationOptions OrElse TypeOf f Is SelectEncoding Then
                         Click(f, "Next")
                     ElseIf FindAll(f).OfType(Of ComboBox).Any() Then
-                        FileAs(f, source, "Open")
+                        ChooseFile(f, source, "Open")
                     Else
                         Click(f, "Yes")
                     End If

@@ -1,29 +1,8 @@
 Public Class MimicTests
     ''' <summary>Device > Connect Mimic (or the Mimic's status icon), choosing the stand-in's port.</summary>
     Private Shared Function ConnectMimic(form As FrmTerminal, mimic As StandInDevice, Optional connect As Action = Nothing) As List(Of String)
-        Return Answering(If(connect, Sub() form.MnuMimicConnect.PerformClick()),
-            Sub(f)
-                If TypeOf f Is PortSelect Then
-                    Dim ports = CType(f, PortSelect).PortSelectionCombo
-                    ports.SelectedIndex = ports.FindString(mimic.Port & " ")
-                End If
-                Click(f, If(TypeOf f Is FrmCheck, "Continue", "OK"))
-            End Sub)
+        Return Connection.Connect(form, mimic, connectAction:=If(connect, Sub() form.MnuMimicConnect.PerformClick()))
     End Function
-
-    ''' <summary>Mono's file dialog: types the path and clicks Open or Save.</summary>
-    Private Shared Sub ChooseFile(f As Form, path As String, button As String)
-        FindAll(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-        Click(f, button)
-    End Sub
-
-    Private Shared Sub Wait(seconds As Double, Optional done As Func(Of Boolean) = Nothing)
-        Dim watch = Stopwatch.StartNew()
-        Do Until watch.Elapsed.TotalSeconds > seconds OrElse (done IsNot Nothing AndAlso done())
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
 
     <Fact>
     Public Sub MimicConnectsAndDisconnectsAndItsPortIsOfferedAtTheNextStart()
@@ -39,7 +18,7 @@ Public Class MimicTests
                 Assert.False(form.MnuMBConnect.Enabled)
                 Assert.Equal("&Send Text File to Mimic...", form.MnuSendText.Text)
                 Assert.Equal(mimic.Port, MBUtils.Options.Mimic.PortName)
-                Wait(1, Function() mimic.Logged("MIMIC").Contains("probe"))
+                WaitFor(Function() mimic.Logged("MIMIC").Contains("probe"), 1)
                 Assert.Contains("probe", mimic.Logged("MIMIC"))
 
                 form.MnuMimicDisconnect.PerformClick()
@@ -106,7 +85,7 @@ Public Class MimicTests
             form.MnuMimicConnect.PerformClick()
             Assert.Equal("Embosser On", form.EmbosserStatusLabel.Text)
             Assert.True(form.MnuMimicDisconnect.Enabled)
-            Wait(2, Function() device.Logged("CMD").Contains("em on"))
+            WaitFor(Function() device.Logged("CMD").Contains("em on"), 2)
             Dim commands = device.Logged("CMD")
             Assert.Equal({"em off", "em on"}, commands.Skip(commands.IndexOf("em off")))
             form.MnuMBDisconnect.PerformClick()
@@ -124,7 +103,7 @@ Public Class MimicTests
                     If TypeOf f Is ForwardTranslationOptions Then Click(f, "Next") Else ChooseFile(f, text, "Open")
                 End Sub)
             Assert.Equal(2, dialogs.Count)
-            Wait(5, Function() mimic.Logged("MIMIC-STORE").Any())
+            WaitFor(Function() mimic.Logged("MIMIC-STORE").Any(), 5)
             Assert.Equal("RECEIVED1" & vbTab & "13 bytes" & vbTab & "b'Hello Mimic\r\n'", mimic.Logged("MIMIC-STORE").Single())
             Assert.True(form.MnuSendText.Enabled)
             form.MnuMimicDisconnect.PerformClick()
@@ -155,7 +134,7 @@ Public Class MimicTests
             ' After the receive the same file is shown on the screen.
             dialogs = Answering(Sub() form.MnuDisplayFile.PerformClick(), pressSend)
             Assert.Equal({"Display File from Mimic|Click OK, then press Send on the Mimic.|OK"}, dialogs)
-            Wait(10, Function() Not form.MimicDisplay)
+            WaitFor(Function() Not form.MimicDisplay, 10)
             Assert.Contains("This file lives in its memory.", form.TxtTerm.Text)
 
             ' The screen is not saved: Cancel keeps the Mimic, No disconnects it.

@@ -21,41 +21,22 @@ Public Class SendTextTests
     ''' the directory dialog (encoding chosen, then OK, or Exit).</summary>
     Private Shared Function Send(form As FrmTerminal, file As String, forward As Boolean, Optional exitDirectory As Boolean = False) As List(Of String)
         ' The directory dialog asks the device for its files while it loads, pumping messages.
-        Dim loaded = False
-        Dim onLoad As EventHandler = Sub() loaded = True
-        AddHandler MBDirView.Instance.Load, onLoad
-        Try
-            Return Answering(Sub() form.MnuSendText.PerformClick(),
-                Sub(f)
-                    If TypeOf f Is ForwardTranslationOptions Then
-                        Dim options = CType(f, ForwardTranslationOptions)
-                        options.NoForwardTranslation.Checked = Not forward
-                        options.ForwardTranslationOn.Checked = forward
-                        options.ConfirmButton.PerformClick()
-                    ElseIf TypeOf f Is MBDirView Then
-                        AnswerDirectory(CType(f, MBDirView), Function() loaded, exitDirectory)
-                    Else ' Mono's file dialog: the file name box and Open
-                        FindAll(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                        Click(f, "Open")
-                    End If
-                End Sub)
-        Finally
-            RemoveHandler MBDirView.Instance.Load, onLoad
-        End Try
+        Return Answering(Sub() form.MnuSendText.PerformClick(), MemoryTests.AfterLoad(
+            Sub(f)
+                If TypeOf f Is ForwardTranslationOptions Then
+                    Dim options = CType(f, ForwardTranslationOptions)
+                    options.NoForwardTranslation.Checked = Not forward
+                    options.ForwardTranslationOn.Checked = forward
+                    options.ConfirmButton.PerformClick()
+                ElseIf TypeOf f Is MBDirView Then
+                    Dim dir = CType(f, MBDirView)
+                    dir.EncodingsSelection.SelectedItem = MBComm.CodePages.First(Function(c) c.Value = MBComm.CodePage.CentralEuropean)
+                    If exitDirectory Then dir.ExitButton.PerformClick() Else dir.ConfirmButton.PerformClick()
+                Else ' Mono's file dialog: the file name box and Open
+                    ChooseFile(f, file, "Open")
+                End If
+            End Sub))
     End Function
-
-    Private Shared Sub AnswerDirectory(dir As MBDirView, loaded As Func(Of Boolean), exitDirectory As Boolean)
-        If Not loaded() Then
-            Dim later As New Timer With {.Interval = 100, .Enabled = True}
-            AddHandler later.Tick, Sub()
-                                       later.Dispose()
-                                       AnswerDirectory(dir, loaded, exitDirectory)
-                                   End Sub
-            Return
-        End If
-        dir.EncodingsSelection.SelectedItem = MBComm.CodePages.First(Function(c) c.Value = MBComm.CodePage.CentralEuropean)
-        If exitDirectory Then dir.ExitButton.PerformClick() Else dir.ConfirmButton.PerformClick()
-    End Sub
 
     <Fact>
     Public Sub ATextFileInACentralEuropeanCodePageArrivesWholeOnTheDevice()

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class UpgradeTests
     Implements IDisposable
-    Private Shared ReadOnly Data As String = FindData()
+    Private Shared ReadOnly Data As String = Path.Combine(Path.GetDirectoryName(StandInDevice.StubsFolder()), "002_MBComm", "tests", "Upgrade")
     ' V92A306.hex: 16 bytes at 0, 8 bytes at 0x20; the gap between is filled with 0xFF.
     Private Shared ReadOnly Image As Byte() = Text.Encoding.ASCII.GetBytes("Stand-in firmwar").
         Concat(Enumerable.Repeat(CByte(255), 16)).Concat(Text.Encoding.ASCII.GetBytes("e image" & vbLf)).ToArray()
@@ -13,14 +13,6 @@ Public Class UpgradeTests
     Public Sub Dispose() Implements IDisposable.Dispose
         File.Delete(FlashOut)
     End Sub
-
-    Private Shared Function FindData() As String
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(root, "stubs"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        Loop
-        Return Path.Combine(root, "002_MBComm", "tests", "Upgrade")
-    End Function
 
     Private Function Device(mode As String, ParamArray more As String()) As StandInDevice
         Return New StandInDevice({$"--mode {mode} --erase-time 0.2 --quiet-gap 0.3 --flash-out ""{FlashOut}"""}.Concat(more).ToArray())
@@ -40,8 +32,7 @@ Public Class UpgradeTests
                 ElseIf TypeOf f Is SelLanguage Then
                     CType(f, SelLanguage).Combo1.SelectedIndex = 4
                 ElseIf f.GetType().Name = "DialogForm" Then
-                    FindAll(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Path.Combine(Data, file)
-                    Click(f, "Open")
+                    ChooseFile(f, Path.Combine(Data, file), "Open")
                     Return
                 End If
                 Click(f, "OK")
