@@ -476,7 +476,7 @@ Partial Friend Class FrmTerminal
         '
         'txtTerm
         '
-        Me.TxtTerm.AutoSize = True
+        Me.TxtTerm.AutoSize = False
         Me.TxtTerm.BackColor = System.Drawing.SystemColors.Window
         Me.TxtTerm.Font = New System.Drawing.Font("Arial", 10.2!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.TxtTerm.Location = New System.Drawing.Point(226, 256)
@@ -636,7 +636,7 @@ Partial Friend Class FrmTerminal
 
         With TxtTerm
             .SelectionLength = Len(.Text)
-            .AutoSize = True
+            .AutoSize = False
             .MaxLength = 0
             .ScrollBars = RichTextBoxScrollBars.Both
         End With
