@@ -69,11 +69,14 @@ Public Class UpgradeTests
     Public Sub ModelUpgradeSendsTheLicenceNumberAndTheDeviceRefusesIt()
         Using dev = Device("program-software"), form = OpenTerminal()
             Connect(form, dev)
+            ' A software upgrade first: the device's version is then no longer the one read at
+            ' connect, which the model upgrade sends; the licence is refused all the same.
+            Assert.Contains(Upgrade(form, "V92A306.hex"), Function(d) d.Contains("The upgrade completed successfully."))
             Dim dialogs = Upgrade(form, Nothing, "LIC-0042")
             Assert.Contains(dialogs, Function(d) d.StartsWith("Device Model Upgrade|") AndAlso d.Contains("12345678|") AndAlso d.Contains("V910205|"))
             Assert.Contains(dialogs, Function(d) d.Contains("An error occurred during the upgrade."))
-            Assert.Contains("vch V910205LIC-0042F", dev.Logged("CMD"))
-            Assert.DoesNotContain("flash", dev.Logged("CMD"))
+            ' Nothing is flashed after the refused request.
+            Assert.Equal("vch V910205LIC-0042F", dev.Logged("CMD").Last())
         End Using
     End Sub
 

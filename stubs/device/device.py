@@ -926,9 +926,9 @@ class Session:
     def cmd_vch(self, kw, arg):
         """VCH / VCH1 in boot mode: <file name (7)><serial or licence><hardware letter>
         [<language digit> on MB25C]. A software update (the device's own serial) is accepted
-        with 4. A model upgrade (the device's current version followed by a licence number
-        that is not its serial, HandleModelUpdate) is always refused with 5: the stand-in is
-        the licence authority and grants none."""
+        with 4. Every other VCH, whatever version it names, is refused with 5: a model upgrade
+        (a licence number in place of the serial, HandleModelUpdate) is never granted, as the
+        stand-in is the licence authority and grants none."""
         d = self.dev
         head = arg.rstrip()
         lang = None
@@ -938,12 +938,9 @@ class Session:
         if head.endswith(d.serial) and len(head) > len(d.serial):
             name, serial = head[:-len(d.serial)], d.serial
             refuse = False
-        elif head.upper().startswith(d.version.upper()) and head[7:].strip():
-            name, serial = head[:7], head[7:]
-            refuse = True
         else:
             name, serial = head[:7], head[7:]
-            refuse = False
+            refuse = True
         if refuse:
             d.log("VCH", "refused model upgrade: version %s licence %s hardware %s" % (name, serial, hw))
             self.vch = None
