@@ -14,6 +14,7 @@ Public Class ConnectTests
             Assert.Equal("Device Disconnected", form.CaltelioStatusLabel.Text)
             Assert.False(form.AxMSCom.IsOpen)
             Assert.True(form.MnuMBConnect.Enabled)
+            WaitFor(Function() device.Logged("CMD").Contains("pc s1 off"))
             Assert.Contains("pc s1 off", device.Logged("CMD"))
         End Using
     End Sub

@@ -90,6 +90,7 @@ Public Class MemoryTests
             ' The selected entry, LETTER.TXT (the first, after the undelete), took the typed name.
             Assert.Equal("ITEMS 11,LIST 7", seen.Last())
             Assert.Contains(dialogs, Function(d) d.Contains("Do you want to delete all files on the device?"))
+            WaitFor(Function() device.Logged("DELETE").Contains("all: ITEMS LIST"))
             Assert.Contains("all: ITEMS LIST", device.Logged("DELETE"))
             Disconnect(form)
         End Using
@@ -103,7 +104,9 @@ Public Class MemoryTests
             WaitFor(Function() DisplayFile = 0 AndAlso Not form.Timer4.Enabled)
             Assert.Equal("Milk" & vbCrLf & "Bread" & vbCrLf, form.TxtTerm.Text)
             ' Embossing is off while the file comes, and on again after it.
-            Assert.Equal({"em off", "pr NOTE", "em on"}, device.Logged("CMD").Where(Function(c) c.StartsWith("em") OrElse c.StartsWith("pr")))
+            Dim emAndPr = Function() device.Logged("CMD").Where(Function(c) c.StartsWith("em") OrElse c.StartsWith("pr"))
+            WaitFor(Function() emAndPr().SequenceEqual({"em off", "pr NOTE", "em on"}))
+            Assert.Equal({"em off", "pr NOTE", "em on"}, emAndPr())
             Assert.True(form.MnuEmbossFile.Enabled)
             Disconnect(form)
         End Using

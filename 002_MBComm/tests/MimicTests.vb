@@ -18,7 +18,7 @@ Public Class MimicTests
                 Assert.False(form.MnuMBConnect.Enabled)
                 Assert.Equal("&Send Text File to Mimic...", form.MnuSendText.Text)
                 Assert.Equal(mimic.Port, MBUtils.Options.Mimic.PortName)
-                WaitFor(Function() mimic.Logged("MIMIC").Contains("probe"), 1)
+                WaitFor(Function() mimic.Logged("MIMIC").Contains("probe"))
                 Assert.Contains("probe", mimic.Logged("MIMIC"))
 
                 form.MnuMimicDisconnect.PerformClick()
@@ -85,9 +85,9 @@ Public Class MimicTests
             form.MnuMimicConnect.PerformClick()
             Assert.Equal("Embosser On", form.EmbosserStatusLabel.Text)
             Assert.True(form.MnuMimicDisconnect.Enabled)
-            WaitFor(Function() device.Logged("CMD").Contains("em on"), 2)
-            Dim commands = device.Logged("CMD")
-            Assert.Equal({"em off", "em on"}, commands.Skip(commands.IndexOf("em off")))
+            Dim fromEmOff = Function() device.Logged("CMD").SkipWhile(Function(c) c <> "em off")
+            WaitFor(Function() fromEmOff().Contains("em on"))
+            Assert.Equal({"em off", "em on"}, fromEmOff())
             form.MnuMBDisconnect.PerformClick()
         End Using
     End Sub
@@ -103,7 +103,7 @@ Public Class MimicTests
                     If TypeOf f Is ForwardTranslationOptions Then Click(f, "Next") Else ChooseFile(f, text, "Open")
                 End Sub)
             Assert.Equal(2, dialogs.Count)
-            WaitFor(Function() mimic.Logged("MIMIC-STORE").Any(), 5)
+            WaitFor(Function() mimic.Logged("MIMIC-STORE").Any())
             Assert.Equal("RECEIVED1" & vbTab & "13 bytes" & vbTab & "b'Hello Mimic\r\n'", mimic.Logged("MIMIC-STORE").Single())
             Assert.True(form.MnuSendText.Enabled)
             form.MnuMimicDisconnect.PerformClick()

@@ -47,6 +47,7 @@ Public Class SendTextTests
             Connect(form, device)
             Send(form, file, False)
             Dim sent = Text.Encoding.GetEncoding(1250).GetBytes(line)
+            WaitFor(Function() device.Logged("STORE").Any())
             Assert.Contains($"NOTE.TXT{vbTab}{sent.Length} bytes{vbTab}{AsLogged(sent)}", device.Logged("STORE"))
             ' The file-sent state: the send controls are back and the embosser is on again.
             Assert.True(form.MnuSendText.Enabled)
@@ -79,6 +80,7 @@ Public Class SendTextTests
             Send(form, file, True)
             timer.Dispose()
             ' The stand-in drops the forward-translation lead-in; what came before Cancel is kept.
+            WaitFor(Function() device.Logged("STORE").Any())
             Dim stored = device.Logged("STORE").Single().Split(vbTab(0))
             Assert.StartsWith(stored(2).TrimEnd("'"c), AsLogged(Text.Encoding.ASCII.GetBytes(line)))
             Assert.InRange(CInt(stored(1).Split(" "c)(0)), 5, line.Length - 10)

@@ -103,8 +103,9 @@ Public Class TerminalTests
             Raise(form.SbrStatus, "OnPanelClick", New StatusBarPanelClickEventArgs(form.SbrStatus.Panels(0), MouseButtons.Left, 1, 0, 0))
             Assert.Equal("Chat mode off", form.SbrStatus.Panels(0).Text)
             Assert.True(form.TxtTerm.ReadOnly)
-            Dim commands = device.Logged("CMD")
-            Assert.Equal({"s1 off", "ww off", "board", "board", "ww on"}, commands.Skip(commands.IndexOf("nw on") + 1))
+            Dim afterChatOn = Function() device.Logged("CMD").SkipWhile(Function(c) c <> "nw on").Skip(1)
+            WaitFor(Function() afterChatOn().SequenceEqual({"s1 off", "ww off", "board", "board", "ww on"}))
+            Assert.Equal({"s1 off", "ww off", "board", "board", "ww on"}, afterChatOn())
         End Using
     End Sub
 
@@ -152,8 +153,9 @@ Public Class TerminalTests
             Answering(Sub() form.MnuFileExit.PerformClick(), Answer("No"))
             Assert.True(form.IsDisposed)
             Assert.False(MBOpen)
-            Dim commands = device.Logged("CMD")
-            Assert.Equal({"chat", "ww on", "nw off", "pc s1 off"}, commands.Skip(commands.Count - 4))
+            Dim lastFour = Function() device.Logged("CMD").AsEnumerable().Reverse().Take(4).Reverse()
+            WaitFor(Function() lastFour().SequenceEqual({"chat", "ww on", "nw off", "pc s1 off"}))
+            Assert.Equal({"chat", "ww on", "nw off", "pc s1 off"}, lastFour())
         End Using
     End Sub
 

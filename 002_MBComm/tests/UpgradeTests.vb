@@ -59,6 +59,7 @@ Public Class UpgradeTests
             Connect(form, dev)
             Dim dialogs = Upgrade(form, "V92A307.hex")
             Assert.Contains(dialogs, Function(d) d.Contains("The upgrade failed."))
+            WaitFor(Function() dev.Logged("CMD").Contains("foff"))
             Assert.Contains("foff", dev.Logged("CMD"))
             Assert.DoesNotContain(dev.Logged("CMD"), Function(c) c.StartsWith("flash4"))
             Assert.Equal(0L, New FileInfo(FlashOut).Length)
