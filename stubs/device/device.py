@@ -423,7 +423,7 @@ class Session:
         self.raw_buf = bytearray()
         self.raw_last = 0.0
         self.flash_candidates = []
-        self.vch = None                  # accepted VCH (name, serial) waiting for the flash
+        self.vch = None                  # accepted VCH's file name, waiting for the flash
         self.text_buf = bytearray()
         self.generation = 0              # bumps on abort: drops pending timed output
         self.alive = True
@@ -653,7 +653,7 @@ class Session:
             self.dev.flash_image = data
             self.save_flash(data)
             if self.vch:
-                self.dev.version, self.dev.serial = self.vch[0], self.vch[1] or self.dev.serial
+                self.dev.version = self.vch
             self.dev.log("FLASH", "written %d bytes, checksum %d" % (len(data), total))
             self.send_later(0.2, bytes([ST_OK]))
         else:
@@ -935,20 +935,15 @@ class Session:
         if head[-1:].isdigit():
             lang, head = head[-1], head[:-1]
         hw, head = (head[-1], head[:-1]) if head else ("", "")
-        if head.endswith(d.serial) and len(head) > len(d.serial):
-            name, serial = head[:-len(d.serial)], d.serial
-            refuse = False
-        else:
-            name, serial = head[:7], head[7:]
-            refuse = True
-        if refuse:
-            d.log("VCH", "refused model upgrade: version %s licence %s hardware %s" % (name, serial, hw))
+        if not (head.endswith(d.serial) and len(head) > len(d.serial)):
+            d.log("VCH", "refused model upgrade: version %s licence %s hardware %s" % (head[:7], head[7:], hw))
             self.vch = None
             self.send_later(0.2, bytes([ST_REFUSED]))
         else:
+            name = head[:-len(d.serial)]
             d.log("VCH", "accepted: file %s serial %s hardware %s%s" % (
-                name, serial, hw, "" if lang is None else " language " + lang))
-            self.vch = (name, serial)
+                name, d.serial, hw, "" if lang is None else " language " + lang))
+            self.vch = name
             if hw:
                 d.hw = hw
             if lang is not None:
