@@ -28,6 +28,8 @@ Public Class InternetTests
                 TerminalTests.ChatMode(form)
                 TerminalTests.Type(form, "Hi")
                 Assert.True(WaitFor(Function() device.Logged("TEXT").Count = 2, 10))
+                ' The device's echo shows, so disconnecting asks whether to save the display.
+                Assert.True(WaitFor(Function() form.TxtTerm.Text = "Hi", 10))
                 TerminalTests.ChatMode(form)
                 Dim listed As String() = Nothing
                 Answering(Sub() form.MnuMBMemory.PerformClick(), MemoryTests.AfterLoad(
@@ -36,7 +38,7 @@ Public Class InternetTests
                     End Sub))
                 Assert.NotEmpty(listed)
 
-                form.MnuMBInternetDisconnect.PerformClick()
+                Answering(Sub() form.MnuMBInternetDisconnect.PerformClick(), Sub(f) Click(f, "No"))
                 WaitFor(Function() device.Logged("TCP").Contains("closed"), 10)
                 Assert.Equal("Device Disconnected", form.CaltelioStatusLabel.Text)
                 Assert.Contains("closed", device.Logged("TCP"))
