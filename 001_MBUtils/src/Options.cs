@@ -249,6 +249,7 @@ namespace MBUtils
                     if (key != null)
                     {
                         key.SetValue(name, value);
+                        key.Close();
                     }
                 }
 
@@ -288,9 +289,11 @@ namespace MBUtils
                         RegistryKey key = RegistryKey.OpenSubKey(MB_REGISTRY_KEY_NAME + @"\Port");
                         if (key != null)
                         {
-                            int p = Convert.ToInt32(key.GetValue("Parity"));
+                            object o = key.GetValue("Parity");
                             key.Close();
-                            return (Parity)p;
+                            // A missing value gives null, as for StopBits.
+                            if (o == null) return null;
+                            return (Parity)Convert.ToInt32(o);
                         }
                         return null;
                     }
@@ -301,9 +304,9 @@ namespace MBUtils
                         {
                             if (value == null)
                             {
-                                // Null removes the stored value rather than writing it.
-                                // RegistryKey.SetValue rejects a null value.
-                                key.DeleteValue("Parity");
+                                // Null removes the stored value, if any, rather than writing
+                                // it. RegistryKey.SetValue rejects a null value.
+                                key.DeleteValue("Parity", false);
                             }
                             else
                             {
@@ -334,7 +337,10 @@ namespace MBUtils
                         RegistryKey key = RegistryKey.CreateSubKey(MB_REGISTRY_KEY_NAME + @"\Port");
                         if (key != null)
                         {
-                            key.SetValue("StopBits", (int?)value);
+                            // Null removes the stored value, as for Parity.
+                            if (value == null) key.DeleteValue("StopBits", false);
+                            else key.SetValue("StopBits", (int?)value);
+                            key.Close();
                         }
                     }
                 }

@@ -38,6 +38,12 @@ namespace MBUtils.Tests
             // Setting a null port name keeps the stored one.
             Options.Caltelio.Port.Name = null;
             Assert.Equal("/dev/pts/8", Options.Caltelio.Port.Name);
+
+            // Null parity and stop bits remove the stored values, also when none is stored.
+            Options.Caltelio.Port.StopBits = null;
+            Options.Caltelio.Port.Parity = null;
+            Options.Caltelio.Port.Parity = null;
+            Assert.Null(Options.Caltelio.Port.StopBits);
         }
     }
 }
