@@ -216,7 +216,7 @@ Partial Class frmPortProperty
     '
     'Button1
     '
-    Me.Button1.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    Me.Button1.DialogResult = System.Windows.Forms.DialogResult.OK
     Me.Button1.Location = New System.Drawing.Point(58, 252)
     Me.Button1.Name = "Button1"
     Me.Button1.Size = New System.Drawing.Size(146, 28)

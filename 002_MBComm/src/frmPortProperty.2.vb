@@ -54,11 +54,11 @@ Public Class frmPortProperty
     ' A handshake value outside 0 to 3 leaves every flow button unchecked.
     Select Case iFlow
       Case 0 ''HShakeNone
-        optFlow0.Checked = True
+        optFlow2.Checked = True
       Case 1 ''HShakeXonXoff
         optFlow1.Checked = True
       Case 2 ''HShakeRTS
-        optFlow2.Checked = True
+        optFlow0.Checked = True
       Case 3 ''HShakeRTSXonXoff
         optFlow3.Checked = True
     End Select
@@ -69,7 +69,7 @@ Public Class frmPortProperty
 
 #Region "Control Events"
 	Private Sub optFlow0_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow0.Click
-		iFlow = 0
+		iFlow = 2
 	End Sub
 
 	Private Sub optFlow1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow1.Click
@@ -77,7 +77,7 @@ Public Class frmPortProperty
 	End Sub
 
 	Private Sub optFlow2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow2.Click
-		iFlow = 2
+		iFlow = 0
 	End Sub
 
 	Private Sub optFlow3_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow3.Click
@@ -85,10 +85,12 @@ Public Class frmPortProperty
 	End Sub
 
 	''' <summary>
-	''' Only the speed and the USB option are stored here. A non-numeric speed typed into the box
-	''' makes Convert.ToInt32 throw before anything is stored.
+	''' Only the speed and the USB option are stored here. A speed typed into the box that is not
+	''' a whole number keeps the dialog open, and nothing is stored.
 	''' </summary>
 	Private Sub Button1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Button1.Click
+		Dim speed As Integer
+		If Not Integer.TryParse(cboSpeed.Text, speed) Then Me.DialogResult = System.Windows.Forms.DialogResult.None : Exit Sub
 		PortParams.BaudRate = Convert.ToInt32(cboSpeed.Text)
     PortParams.BaudRate = Convert.ToInt32(cboSpeed.Text)
     Options.Caltelio.Port.USBReliableTransfer = CheckBoxSafeUSB.Checked

@@ -220,11 +220,11 @@ Partial Friend Class frmTerminal
 
                 If (KeyCode >= Keys.NumPad0 And KeyCode <= Keys.NumPad9) Then
                     ' Alt codes build up in decimal, one digit per key. Alt held with 6 then 5
-                    ' gives 6, then 65. Past 255 the value wraps once: 30 then 0 gives 300 - 256 =
-                    ' 44.
+                    ' gives 6, then 65. Past 255 the value wraps modulo 256: 30 then 0 gives 300 -
+                    ' 256 = 44.
                     NewCode = ((AltCode * 10) + KeyCode) - Keys.NumPad0
                     If NewCode >= 256 Then
-                        NewCode = NewCode - 256
+                        NewCode = NewCode Mod 256
                     End If
                     AltCode = NewCode
                 End If
@@ -261,7 +261,7 @@ Partial Friend Class frmTerminal
                 If ValidKeyCode Then
                     NewCode = (AltCode * 10) + rtn
                     If NewCode >= 256 Then
-                        NewCode = NewCode - 256
+                        NewCode = NewCode Mod 256
                     End If
                     AltCode = NewCode
                 End If
@@ -561,7 +561,7 @@ Partial Friend Class frmTerminal
             ' MsgBox returns 6 for Yes and 2 for Cancel.
             If ret = 6 Then
                 mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())
-                If ret = 2 Then Exit Sub
+                If ScreenSaved = False Then Exit Sub
             ElseIf ret = 2 Then
                 Exit Sub
             End If

@@ -52,6 +52,10 @@ Partial Friend Class frmTerminal
 
 		Dim rdr As BinaryReader
         Dim fs As New FileStream(Fname, FileMode.Open, FileAccess.Read)
+        If Err.Number Then
+            MsgBox(ErrorToString(), MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
         rdr = New BinaryReader(fs)
 
 		mnuEmbossFile.Enabled = False
@@ -521,6 +525,7 @@ Partial Friend Class frmTerminal
         dialog.SettingsButtonEnabled = enable_settings
         rc = dialog.ShowDialog(Me, pparams)
         If rc = System.Windows.Forms.DialogResult.Cancel Then
+            dialog.Dispose()
             Return False
         End If
         dialog.Dispose()

@@ -140,9 +140,9 @@ Partial Friend Class frmTerminal
             If answer = MsgBoxResult.Cancel Then Exit Sub
             If answer = MsgBoxResult.Yes Then
                 mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())
-                ' A ret of 2, the value of MsgBoxResult.Cancel, after the save handler ends the
+                ' A save that is cancelled or fails leaves ScreenSaved False, which ends the
                 ' disconnect and leaves the port open.
-                If ret = 2 Then Exit Sub
+                If ScreenSaved = False Then Exit Sub
             End If
         End If
         ' Marked saved first so the prompt is not repeated. Chat mode is switched off through its
@@ -205,12 +205,15 @@ Partial Friend Class frmTerminal
         ' CreateSubKey opens the key under HKEY_CURRENT_USER, or creates it if it is absent.
         Dim regkey As RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\MB-Comm\Mimic")
         regkey.SetValue("Port", portname)
+        regkey.Close()
     End Sub
 
     Private Function ReadMimicPortFromRegistry() As String
         Dim regkey As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\MB-Comm\Mimic")
         If Not (regkey Is Nothing) Then
-            Return regkey.GetValue("Port").ToString
+            Dim port As String = regkey.GetValue("Port").ToString
+            regkey.Close()
+            Return port
         End If
         ' With no Mimic key yet, this returns Nothing rather than a default port.
         Return Nothing
@@ -279,6 +282,7 @@ Partial Friend Class frmTerminal
         If MBOpen Then
             imgConnected_Click(imgConnected.Item(1), New System.EventArgs())
         Else
+            OldEcho = Echo
             Echo = False
             If Not mimic_connected Then
                 If DirRet = 0 Then Exit Sub
@@ -294,7 +298,6 @@ Partial Friend Class frmTerminal
                 Text1.Enabled = False
                 imgConnected.Item(1).BringToFront()
                 mimicOn = True
-                OldEcho = Echo
                 Text0.Visible = False
                 Frame1.Item(0).Visible = False
                 txtTerm.ReadOnly = False
@@ -370,7 +373,7 @@ Partial Friend Class frmTerminal
                 If ret = MsgBoxResult.Cancel Then Exit Sub
                 If ret = MsgBoxResult.Yes Then
                     mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())
-                    If ret = 2 Then Exit Sub
+                    If ScreenSaved = False Then Exit Sub
                 End If
             End If
             Text = GetDefaultCaption()

@@ -15,6 +15,8 @@ Partial Friend Class frmTerminal
         Dim Result As String
         Dim FilterNum As Short
 
+        On Error Resume Next
+
         ' With DirRet 0 no file is received, but ReceiveDone still closes the log and
         ' re-enables the toolbar.
         If DirRet = 0 Then
@@ -382,13 +384,14 @@ ReceiveDone:
         Dim templine As String
         Dim caddr As Integer
         Dim filler As Byte, fileLen As Long
-        numsaved = lastpercent = 0
+        numsaved = 0 : lastpercent = 0
         startadd = 0
         Dim ofs As New IO.FileStream(outfilename, IO.FileMode.Open)
         Dim iwriter = New IO.BinaryWriter(ofs)
 
         ifs = New IO.FileStream(infilename, IO.FileMode.Open)
         ip = New IO.StreamReader(ifs)
+        On Error GoTo ConvertFailed
         fileLen = ifs.Length
 
         CancelSend = False
@@ -530,6 +533,13 @@ continueloop:
         flash_cmd = Str(startadd) & Str(cs) & Str(chg)
 
         Return True
+
+ConvertFailed:
+        ' A line that is not all hex digits, or has an odd digit count, ends up here; both
+        ' files are closed so neither stays locked.
+        ip.Close()
+        iwriter.Close()
+        Return False
     End Function
 
     Private Function ver_conflit() As Boolean
@@ -554,7 +564,7 @@ continueloop:
         If version_cmp_new = version_cmp_file And Mid(SendFileName, 6, 2) = Mid(VersionOld, 6, 2) Then
             ret = MsgBox(LoadString(290), (MsgBoxStyle.YesNo + MsgBoxStyle.Question), LoadString(285))
             If ret = MsgBoxResult.No Then ver_conflit = True
-        ElseIf version_cmp_new < version_cmp_file Or Mid(SendFileName, 6, 2) < Mid(VersionOld, 6, 2) Then
+        ElseIf version_cmp_new < version_cmp_file Or (version_cmp_new = version_cmp_file And Mid(SendFileName, 6, 2) < Mid(VersionOld, 6, 2)) Then
             ret = MsgBox(LoadString(291), (MsgBoxStyle.YesNo + MsgBoxStyle.Question), LoadString(285))
             If ret = MsgBoxResult.No Then ver_conflit = True
         End If

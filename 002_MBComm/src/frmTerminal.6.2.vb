@@ -35,9 +35,9 @@ Partial Friend Class frmTerminal
         flash_wait = 0
         Trace.WriteLine(String.Format("flash_wait = {0:d} - 3", flash_wait))
 
-        ' GetTempFileName creates an empty file on disk. HandleFileSentOrCancelled deletes it when
-        ' it exists.
-        Dim tempFilename As String = System.IO.Path.GetTempFileName()
+        ' GetTempFileName creates an empty file on disk, so it is called only just before the hex
+        ' conversion. HandleFileSentOrCancelled deletes it when it exists.
+        Dim tempFilename As String = Nothing
 
         embOnOff = ConnectionType = MBConnectionType.ProgramSounds Or ConnectionType = MBConnectionType.TestSounds
 
@@ -213,14 +213,15 @@ Partial Friend Class frmTerminal
                         SendCommand2(StartCmd & "vch " & SendFileName & SerialTxt & HVersion & EndCmd, 1000, True)
                     End If
                     BootIgnored = False
-                    ' Nothing in this loop changes flash_wait or checks CancelSend. It ends only
-                    ' when flash_wait is raised to 4 or more while DoEvents runs. A value of 5 is
-                    ' handled as a refusal just below.
-                    Do While flash_wait < 4
+                    ' Nothing in this loop changes flash_wait or checks CancelSend. It ends when
+                    ' flash_wait is raised to 4 or more while DoEvents runs, or after 15 s without
+                    ' an answer. A value of 5, or no answer, is handled as a refusal just below.
+                    Timer3.Enabled = False : Timer3.Interval = 15000 : Timer3.Enabled = True
+                    Do While flash_wait < 4 And Timer3.Enabled = True
 
                         System.Windows.Forms.Application.DoEvents()
                     Loop
-                    If flash_wait = 5 Then
+                    If flash_wait = 5 Or flash_wait < 4 Then
                         If ModelUpdate = False Then FileClose(hSend)
 
                         MsgBox(LoadString(292) & vbCrLf & LoadString(293), MsgBoxStyle.Exclamation)
@@ -236,6 +237,7 @@ Partial Friend Class frmTerminal
                 FileClose(hSend)
                 ' The hex file is converted into the temp file, which is reopened on the same
                 ' handle and sent as binary. HandleFileSentOrCancelled deletes it afterwards.
+                tempFilename = System.IO.Path.GetTempFileName()
                 If HexToBin(Temp, tempFilename) Then
                     hSend = FreeFile()
                     FileOpen((hSend), tempFilename, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
@@ -447,6 +449,7 @@ Partial Friend Class frmTerminal
                 ' HandleFileSentOrCancelled run on this path.
                 If CancelSend = True And ProFinished = True Then
                     FileClose(hSend)
+                    If System.IO.File.Exists(tempFilename) Then System.IO.File.Delete(tempFilename)
                     Close()
                     Exit Sub
                 End If
