@@ -56,7 +56,7 @@ Public Class Constants
     Public Const LanguageCodeDutch As Integer = 1043
     Public Const LanguageCodePolish As Integer = 1045
     Public Const LanguageCodePortuguese As Integer = 1046
-    Public Const LanguageCodeSwedish As Integer = 1054
+    Public Const LanguageCodeSwedish As Integer = 1053
     Public Const LanguageCodeSlovenian As Integer = 1060
     Public Const LanguageCodeLatvian As Integer = 1062
 

@@ -238,8 +238,8 @@ Class FileHandler
         End If
     End Function
     ''' <summary>
-    ''' Under On Error Resume Next a failing statement does not stop the method, and
-    ''' HandleFileSentOrCancelled always runs at the end.
+    ''' Under On Error Resume Next a failing statement does not stop the method; an error is shown
+    ''' after the send, and HandleFileSentOrCancelled always runs at the end.
     ''' </summary>
     Friend Shared Sub SendTextFile(ByVal localFileName As String, ByVal sendFileName As String, ByRef terminal As FrmTerminal, ByRef AxMSCom As MBSerialPort)
         Dim to_mimic As Boolean = False
@@ -295,6 +295,8 @@ Class FileHandler
                 terminal.StartTiming()
                 SendFileToTutor(Title, AxMSCom, terminal)
             End If
+            ' A file that could not be read or a failed port write ends the send with its error.
+            If Err.Number <> 0 Then MsgBox(ErrorToString, MsgBoxStyle.Exclamation)
         End If
         HandleFileSentOrCancelled(to_mimic, terminal, sendFileName)
     End Sub

@@ -67,11 +67,11 @@ Public Class FrmPortProperty
         iFlow = FrmTerminal.DefInstance.AxMSCom.Handshake
 		Select Case iFlow
 			Case 0
-				FlowOptionHardware.Checked = True
+				FlowOptionNone.Checked = True
 			Case 1
 				OptFlow1.Checked = True
 			Case 2
-				FlowOptionNone.Checked = True
+				FlowOptionHardware.Checked = True
 			Case 3
 				OptFlow3.Checked = True
 		End Select
@@ -79,7 +79,7 @@ Public Class FrmPortProperty
     End Sub
 
 	Private Sub ClickFlowHardware(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionHardware.Click
-		iFlow = 0
+		iFlow = 2
 	End Sub
 
 	Private Sub ClickFlow1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow1.Click
@@ -87,7 +87,7 @@ Public Class FrmPortProperty
 	End Sub
 
 	Private Sub ClickFlowNone(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionNone.Click
-		iFlow = 2
+		iFlow = 0
 	End Sub
 
 	Private Sub ClickFlow3(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow3.Click

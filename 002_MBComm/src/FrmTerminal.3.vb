@@ -205,6 +205,7 @@ LabelExit:
 
 		dialog.SettingsButtonEnabled = enable_settings
 		If dialog.ShowDialog(Me, pparams) = Windows.Forms.DialogResult.Cancel Then
+				dialog.Dispose()
 				Return False 
 		End If
 
@@ -681,6 +682,7 @@ LabelEndFontChange:
 		' port.
 		Dim key = Registry.CurrentUser.CreateSubKey("Software\MB-Comm\Mimic")
 		key.SetValue("Port", portname)
+		key.Close()
 	End Sub
 
 	Private Function ReadMimicPortFromRegistry() As String
@@ -690,7 +692,9 @@ LabelEndFontChange:
 			Return Nothing
 		End If
 
-		Return key.GetValue("Port").ToString()
+		Dim port As String = key.GetValue("Port").ToString()
+		key.Close()
+		Return port
 	End Function
 
 	''' <summary>
@@ -761,6 +765,8 @@ LabelEndFontChange:
 			Exit Sub
 		End If
 		
+		' The user's echo setting is kept for the disconnect to restore.
+		OldEcho = Echo
 		Echo = False
 		If Mimic_connected Then 
 				Me.Text = My.Resources.Strings.AppTitleMimicConnected
@@ -780,10 +786,6 @@ LabelEndFontChange:
 				ImgConnected0(1).BringToFront()
 					
 				mimicOn = True
-					
-				' Echo is always False at this point, because it is set to True only in the branch
-				' below.
-				OldEcho = Echo
 					
 				CaltelioStatusLabel.Visible = False
 					

@@ -131,13 +131,13 @@ Partial Friend Class FrmTerminal
 						V803 = True
 						V805 = True
 					ElseIf tempver = "8" Then 
-						If VerStr.Length >= posDot + 1 Then
+						If VerStr.Length >= posDot + 2 Then
 							tempver = CStr(VerStr(posDot + 1))
 							If tempver > "0" Then
 								V803 = True
 								V805 = True
 							Else
-								tempver = CStr(VerStr(posDot + 2))
+								tempver = VerStr.SubStr(posDot + 2, 1)
 								If tempver > "2" Then
 									V803 = True
 									If tempver > "4" Then
@@ -274,6 +274,9 @@ Partial Friend Class FrmTerminal
 		Dim BoxTitle As String
 		Dim FilTitle As String
 		Dim Replay As String
+		' A failure, such as an existing file that cannot be deleted, is caught by the Err check
+		' below, which shows it and cleans up.
+		On Error Resume Next
 		
 		If DirRet = 0 Then
 			GoTo closeLog
@@ -329,7 +332,7 @@ Partial Friend Class FrmTerminal
 		End If
 		
 		' GetSaveFilename of the file.
-		Dim INIPath As String = MBUtils.Options.Paths.SendFilePath
+		Dim INIPath As String = MBUtils.Options.Paths.SaveTextPath
         SelectedFileName = Dialogs.GetSaveFilename(Me, FilTitle, BoxTitle, INIPath, Replay)
 		IncomingFileName = SelectedFileName
 		' A cancelled dialog skips the transfer but still runs the clean-up from finish.
@@ -536,7 +539,8 @@ closeLog:
         MBUtils.Options.Paths.SaveTextPath = IO.Path.GetDirectoryName(k)
         Try
             FileHandler.SaveTextFile(k, TxtTerm.Text)
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Return SaveScreenResult.IOError
         End Try
         Return SaveScreenResult.OK
@@ -614,14 +618,14 @@ closeLog:
             Dim bytes(text.Length \ 2 - 1) As Byte
             For i = 0 To text.Length - 1 Step 2
                 Dim str As String = SubStr(text, i, 2)
-                ' A non-hex character makes Convert.ToByte throw, and nothing in this method
-                ' catches it.
-                Dim val As Byte = Convert.ToByte(str, 16)
+                ' A non-hex character fails the line as a bad checksum does.
+                Dim val As Byte
+                If Not Byte.TryParse(str, Globalization.NumberStyles.AllowHexSpecifier, Nothing, val) Then errorOccurred = True
                 bytes.SetValue(val, CInt(i \ 2))
             Next
             ' A bad line checksum stops the conversion, and the function returns False with
             ' whatever was already written left in the output file.
-            If Not CheckLineChecksum(bytes) Then
+            If errorOccurred OrElse Not CheckLineChecksum(bytes) Then
                 errorOccurred = True
                 Exit Do
             End If
@@ -705,7 +709,7 @@ closeLog:
         Dim rem1 As Integer = Convert.ToInt32(If(SendFileName.ToUpper()(0) = "V"c, SubStr(SendFileName, 1, 2), SubStr(SendFileName, 0, 3)))
         Dim rem2 As Integer = Convert.ToInt32(If(VersionOld.ToUpper()(0) = "V"c, SubStr(VersionOld, 1, 2), SubStr(VersionOld, 0, 3)))
         ' The minor parts are compared as strings, so "9" sorts after "10" unless both have the
-        ' same width.
+        ' same width. They count only when the main versions are equal.
         If ((rem1 = rem2) And (SubStr(SendFileName, 5, 2) = SubStr(VersionOld, 5, 2))) Then
             ' True (stop the upgrade) is returned only when the user declines. Yes proceeds.
             If MsgBox(My.Resources.Strings.UpgradeToSameVersionConfirmation, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, My.Resources.Strings.DeviceSoftwareUpgrade) = MsgBoxResult.No Then
@@ -715,7 +719,7 @@ closeLog:
             Return False
         End If
 
-        If ((rem1 < rem2) Or (SubStr(SendFileName, 5, 2) < SubStr(VersionOld, 5, 2))) Then
+        If ((rem1 < rem2) Or ((rem1 = rem2) And (SubStr(SendFileName, 5, 2) < SubStr(VersionOld, 5, 2)))) Then
             If MsgBox(My.Resources.Strings.UpgradeToOlderVersionConfirmation, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, My.Resources.Strings.DeviceSoftwareUpgrade) = MsgBoxResult.No Then
                 VersionConflict = True
                 Exit Function

@@ -148,8 +148,9 @@ Partial Friend Class FrmTerminal
         flash_wait = 0
         Trace.WriteLine(String.Format("flash_wait = {0:d} - 3", flash_wait))
 
-        ' HandleFileSentOrCancelled deletes this file when its name is passed in.
-        Dim HexTempFile As String = Path.GetTempFileName()
+        ' HandleFileSentOrCancelled deletes this file when its name is passed in. Only HexToBin
+        ' creates it, so a send that ends before leaves no file behind.
+        Dim HexTempFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim IsSoundFileBeingSent As Boolean = ConnectionType = MBConnectionType.ProgramSounds Or ConnectionType = MBConnectionType.TestSounds
         If BootVersion Then
             If IsSoundFileBeingSent Then
@@ -216,10 +217,12 @@ Partial Friend Class FrmTerminal
                 If HVersion = "L" And SendFileName(1) < "3" Then HVersion = "F"
                 SendCommand(Commands.VCH + " " & SendFileName & SerialTxt & HVersion & If(MB25C, Chr(SLanguage + 48), ""), 1000, True, True)
                 BootIgnored = False
-                While flash_wait < 4
+                ' No answer within 15 seconds is taken as the refusal (5) is.
+                RestartTimer3(15000)
+                While flash_wait < 4 And Timer3.Enabled
                     Application.DoEvents()
                 End While
-                If flash_wait = 5 Then
+                If flash_wait = 5 Or flash_wait < 4 Then
                     MsgBox(My.Resources.Strings.UpgradeErrorAlert + vbCrLf + My.Resources.Strings.RestartApplicationAlert, MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
@@ -346,7 +349,7 @@ Partial Friend Class FrmTerminal
             ' since the last update.
             If CurrentPosition - SentCharactersCount < Length Then
             Else
-                ProgressDisplay.SetProgress(SentCharactersCount)
+                ProgressDisplay.SetProgress(CurrentPosition)
                 SentCharactersCount = CurrentPosition
             End If
 
@@ -618,7 +621,8 @@ Partial Friend Class FrmTerminal
 
     Private Sub ShowData(ByVal Data As String)
         ' Every chunk is appended to input_log.txt in the current directory before any mode check,
-        ' so test replies are logged too.
+        ' so test replies are logged too. A folder that cannot be written skips the log.
+        On Error Resume Next
         File.AppendAllText("input_log.txt", Data)
 
         On Error GoTo ErrHandler
@@ -750,8 +754,9 @@ ErrHandler:
                     For n = 0 To length - 1
                         str1 = Chr(buffer(n))
                         Select Case str1
-                            ' ^, + and % are SendKeys modifiers and ~ is Enter, so they are
-                            ' wrapped in braces to be typed literally.
+                            ' ^, + and % are SendKeys modifiers, ~ is Enter, and braces,
+                            ' parentheses and brackets are SendKeys syntax, so they are wrapped
+                            ' in braces to be typed literally.
                             Case "^"
                                 str1 = "{^}"
                             Case "+"
@@ -760,6 +765,8 @@ ErrHandler:
                                 str1 = "{%}"
                             Case "~"
                                 str1 = "{~}"
+                            Case "{", "}", "(", ")", "[", "]"
+                                str1 = "{" & str1 & "}"
                             Case Else
                                 If (Asc(str1)) = 0 Then
                                     str1 = "?"

@@ -510,6 +510,7 @@ Partial Friend Class FrmTerminal
                         waited += 100
                     Loop
                 End If
+                newProcess.Dispose()
 
             Catch ex As Exception
                 Trace.WriteLine("ConnectViaInternetClicked ex= " + ex.Message)

@@ -180,6 +180,12 @@ Friend Class MBDirView
                 MBDirView_Closed(Me, New EventArgs())
                 Return
             End If
+            ' Display mode only shows a file that is on the device.
+            If Not SendFile Then
+                MsgBox(My.Resources.Strings.InvalidEntryAlert, CType(MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, MsgBoxStyle), My.Resources.Strings.SelectDeviceFileToDisplay)
+                FilenameField.Focus()
+                Return
+            End If
             ' A new name, or a replaced one, in send mode ends up here.
             VZ80 = True
             VZ80File = MySrcDstFileName
@@ -227,11 +233,11 @@ Friend Class MBDirView
     End Sub
 
     ''' <summary>
-    ''' The name sent is the FilenameField text, not the list row.
+    ''' The name sent is that of the selected row, which is the one removed from the list.
     ''' </summary>
     Private Sub DeleteClicked(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles DeleteButton.Click
         Dim i As Integer
-        SendCommand(Commands.DELETE_FILE & " " & FilenameField.Text, 1000, False, True)
+        SendCommand(Commands.DELETE_FILE & " " & DirTxt(DirInd).SubStr(0, DirTxt(DirInd).IndexOf(" ")), 1000, False, True)
         i = DirInd
         ' Shifts the later entries down one slot. For example, with DirLen 3 and DirInd 1,
         ' DirTxt(1) takes DirTxt(2), DirTxt(2) becomes "", and DirLen becomes 2.
@@ -330,7 +336,7 @@ Friend Class MBDirView
                     Dim len = SendFileName.Length
                     ' The entry is preselected only when SendFileName is followed by the space
                     ' that ends the name column.
-                    If SendFileName = DirTxt(j1).SubStr(0, len) And DirTxt(j1)(len) = " " Then
+                    If SendFileName = DirTxt(j1).SubStr(0, len) AndAlso DirTxt(j1)(len) = " " Then
                         cur = j1
                         newname = False
                     End If

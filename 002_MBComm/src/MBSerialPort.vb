@@ -10,8 +10,8 @@ Public Class MBSerialPort
 
     ReadOnly Property Settings() As String
         Get
-            ' Only BaudRate is read, so 9600 gives "9600,n,8,1".
-            Return String.Format("{0},n,8,1", Me.BaudRate)
+            ' Rate, parity letter, data bits and stop bits: 9600 with no parity gives "9600,n,8,1".
+            Return String.Format("{0},{1},{2},{3}", Me.BaudRate, LCase(Me.Parity.ToString()(0)), Me.DataBits, If(Me.StopBits = IO.Ports.StopBits.OnePointFive, "1.5", CInt(Me.StopBits).ToString()))
         End Get
     End Property
 

@@ -906,7 +906,7 @@ Module Module1
                     StartCmd = "{{"
                     EndCmd = "}}"
                 End If
-                Cont2 = TmpStr.IndexOf(vbCr)
+                Cont2 = TmpStr.IndexOf(vbCr, Cont2)
                 If Cont2 = -1 Then Exit Do
             Else
                 ' The abbreviated "R " form is taken only once, for the first match.
@@ -975,7 +975,8 @@ Module Module1
                     temp = SubStr(TmpStr, Cont2, 0)
                     Cont2 += 4
                     Cont2 = TmpStr.IndexOf(" ", Cont2) + 1
-                    If Cont2 = -1 Then Exit Do
+                    ' 0: no space follows.
+                    If Cont2 = 0 Then Exit Do
                     temp = SubStr(TmpStr, Cont2, 0)
                     Cont2 = TmpStr.IndexOf(vbCr, Cont2)
                     If Cont2 = -1 Then Exit Do
@@ -1091,7 +1092,7 @@ Module Module1
     Private Function DigitConvert(source As String, ByRef position As Short) As Integer
         On Error Resume Next
         position = source.IndexOf(vbCr)
-        If position = -1 Then position = source.Length - 1
+        If position = -1 Then position = source.Length
         Dim lineText As String = SubStr(source, 0, position), LenTerm As Short, CountPos As Short, hasDecimalPoint As Boolean, ascVal As Integer
         Dim s1 As String = Nothing
         CountPos = lineText.IndexOf("#")

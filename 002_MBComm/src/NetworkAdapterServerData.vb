@@ -27,6 +27,8 @@ Public Class NetworkAdapterServerData
             address = "127.0.0.1"
             port = "1944"
             Return
+        Finally
+            webClient.Dispose()
         End Try
         address = GetStringFromJSON("server_address", rawJSON)
         port = GetStringFromJSON("mbcomm_port", rawJSON)

@@ -76,7 +76,7 @@ Friend Class PagingSet
                 VersionProfessional.Checked = True
             Case "P"
                 VersionWriter.Checked = True
-            Case "N"
+            Case "W"
                 VersionWriterPlus.Checked = True
             Case "L"
                 VersionLearningSystem.Checked = True

@@ -39,9 +39,9 @@ Partial Friend Class PortSelect
             Else
                 mbEmulatorMode = 0
                 PortName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, PortSelectionCombo.Text.IndexOf(" "))
-                ' 17 is the length of "Caltelio (USB)", so this checks the end of the item
+                ' 14 is the length of "Caltelio (USB)", so this checks the end of the item
                 ' text.
-                If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 17, 0) = "Caltelio (USB)") Then
+                If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 14, 0) = "Caltelio (USB)") Then
                     FrmTerminal.AccessibleName = "usb"
                 Else
                     'need to look only before the blank char
@@ -130,13 +130,13 @@ Partial Friend Class PortSelect
                         ' matches only keep LoadPort True.
                         If (LoadPort = False) Then
                             PortSelectionCombo.SelectedIndex = ICnt
-                            If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 17, 0) = "Caltelio (USB)") Then
+                            If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 14, 0) = "Caltelio (USB)") Then
                                 FrmTerminal.AccessibleName = "usb"
                             Else
                                 ' Comm port name <COM3> with the combox values <component> are matched
                                 PosSlash = PortSelectionCombo.Text.IndexOf(" ")
                                 FrmTerminal.AccessibleName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, PosSlash)
-                                FrmTerminal.DefInstance.AccessibleName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, 4)
+                                FrmTerminal.DefInstance.AccessibleName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, PosSlash)
                                 'based on version number, default to s1 or cs
                                 If (MBNewVersion = True) Then
                                     MBPort = "s1"
@@ -162,11 +162,11 @@ Partial Friend Class PortSelect
                         End If
                     Next
 
-                    If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 17, 0) = "Caltelio (USB)") Then
+                    If (StringExtensions.SubStr(PortSelectionCombo.Text, PortSelectionCombo.Text.Length - 14, 0) = "Caltelio (USB)") Then
                         FrmTerminal.AccessibleName = "usb"
                     Else
                         'usb not found, use the selected port
-                        FrmTerminal.DefInstance.AccessibleName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, 4)
+                        FrmTerminal.DefInstance.AccessibleName = StringExtensions.SubStr(PortSelectionCombo.Text, 0, PortSelectionCombo.Text.IndexOf(" "))
                         MBPort = If(MBNewVersion = True, "s1", "cs")
                     End If
 

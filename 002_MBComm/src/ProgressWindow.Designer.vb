@@ -96,7 +96,7 @@ Partial Class ProgressWindow
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.BackColor = System.Drawing.SystemColors.Control
-        Me.CancellButton = Me.CancellButton
+        Me.CancelButton = Me.CancellButton
         Me.ClientSize = New System.Drawing.Size(450, 192)
         Me.ControlBox = False
         Me.Controls.Add(Me.TransmissionProgressBar)

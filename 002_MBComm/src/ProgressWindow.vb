@@ -89,8 +89,9 @@ Friend Class ProgressWindow
         TransmissionTypeLabel.Text = description & filename
         TransmissionProgressLabel.Text = progressLabel
         TransmissionProgressBar.Visible = showProgressBar
-        TransmissionProgressBar.Maximum = size
-        ' size must be at least 1, because Value is set to 1 before progressValue.
+        ' A size of 0, such as an empty file's, counts as 1, because Value is set to 1 before
+        ' progressValue.
+        TransmissionProgressBar.Maximum = Math.Max(size, 1)
         TransmissionProgressBar.Value = 1
         CancellButton.Visible = showCancel
         CancellButton.Text = My.Resources.Strings.Cancel
