@@ -16,6 +16,32 @@ Public Class ConnectTests
             Assert.True(form.MnuMBConnect.Enabled)
             WaitFor(Function() device.Logged("CMD").Contains("pc s1 off"))
             Assert.Contains("pc s1 off", device.Logged("CMD"))
+
+            ' Connecting again, the saved port is preselected and its whole name is taken.
+            Connect(form, device)
+            Assert.Equal(device.Port, form.AccessibleName)
+            form.MnuMBDisconnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AUsbBridgePortIsProbedAsUsbFirst()
+        ' The name as listed is \Device\Slabser0: process arguments take a doubled backslash for one.
+        Using device As New StandInDevice("--name \\Device\\Slabser0"), form = OpenTerminal()
+            Try
+                ' Chosen by its whole item: an earlier stand-in's entry may name the same pty.
+                Answering(Sub() form.MnuMBConnect.PerformClick(),
+                    Sub(f)
+                        If TypeOf f Is PortSelect Then CType(f, PortSelect).PortSelectionCombo.SelectedIndex = CType(f, PortSelect).PortSelectionCombo.FindStringExact(device.Port & "    Caltelio (USB)")
+                        Click(f, If(TypeOf f Is FrmCheck, "Continue", "OK"))
+                    End Sub)
+                Assert.Equal("Device Connected", form.CaltelioStatusLabel.Text)
+                Assert.Equal("pc usb on", device.Logged("CMD").First(Function(c) c.StartsWith("pc ")))
+                form.MnuMBDisconnect.PerformClick()
+            Finally
+                ' Its port leaves the list, so no later stand-in on the same pty shows as a bridge.
+                device.Terminate()
+            End Try
         End Using
     End Sub
 
@@ -35,10 +61,12 @@ Public Class ConnectTests
             Answering(Sub() form.MnuPortSettings.PerformClick(),
                       Sub(f)
                           CType(f, FrmPortProperty).SpeedCombo.Text = "57600"
+                          CType(f, FrmPortProperty).FlowOptionHardware.PerformClick()
                           Click(f, "OK")
                       End Sub)
             Assert.Equal(57600, MBUtils.Options.Caltelio.Port.BaudRate)
             Assert.Equal(57600, form.AxMSCom.BaudRate)
+            Assert.Equal(IO.Ports.Handshake.RequestToSend, form.AxMSCom.Handshake)
         End Using
     End Sub
 End Class

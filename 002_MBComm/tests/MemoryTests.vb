@@ -67,6 +67,8 @@ Public Class MemoryTests
                         Dim view = CType(f, MBDirView)
                         seen.Add(String.Join(",", Listed(f)) & "|" & view.DeviceMemoryField.Text)
                         FindAll(f).OfType(Of ListBox).First().SelectedIndex = 1
+                        ' The selected row is deleted, whatever name was typed.
+                        view.FilenameField.Text = "LETTER.TXT"
                         Click(f, "Delete")
                         seen.Add(String.Join(",", Listed(f)) & "|" & view.DeviceMemoryField.Text)
                         Click(f, "Undelete")
@@ -124,6 +126,22 @@ Public Class MemoryTests
             Assert.Equal("ROSE" & vbCrLf & "SICK", File.ReadAllText(target))
             ' The name offered keeps the device file's braille extension and filter.
             Assert.Contains(dialogs, Function(d) d.Contains("poem.brl") AndAlso d.Contains("Braille File(*.BRL)"))
+            Disconnect(form)
+        End Using
+        File.Delete(target)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyDeviceFileIsReceived()
+        Dim target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
+        Using device As New StandInDevice(Files("EMPTY", "")), form = OpenTerminal()
+            Connect(form, device)
+            Answering(Sub() form.MnuReceiveFile.PerformClick(), AfterLoad(
+                Sub(f)
+                    If TypeOf f Is MBDirView Then Click(f, "OK") Else ChooseFile(f, target, "Save")
+                End Sub))
+            WaitFor(Function() device.Logged("CMD").Contains("pr EMPTY"))
+            Assert.Contains("pr EMPTY", device.Logged("CMD"))
             Disconnect(form)
         End Using
         File.Delete(target)
@@ -198,6 +216,31 @@ Public Class MemoryTests
         TmpStr = "FREE MEMORY ,*<%,?:$]\[#" & vbCrLf
         FreeCmd()
         Assert.Equal("1234567890", DirFree)
+    End Sub
+
+    <Fact>
+    Public Sub SendAndDisplayNamesAreCheckedAgainstTheDirectory()
+        Using form = OpenTerminal()
+            TmpStr = "LETTER.TXT  #CC" & vbCrLf
+            DirCmd()
+            ' A file to send whose name is longer than any directory entry.
+            SendFile = True
+            SendFileName = "MEETING_NOTES_DECEMBER_2026.TXT"
+            Answering(Sub() MBDirView.Instance.ShowDialog(), Sub(f) Click(f, "Exit"))
+            ' Display takes only a file that is on the device.
+            Dim dialogs = Answering(Sub() MBDirView.Instance.ShowDialog(),
+                Sub(f)
+                    If TypeOf f Is MBDirView Then
+                        CType(f, MBDirView).FilenameField.Text = "NOTES"
+                        Click(f, "Display")
+                        Click(f, "Exit")
+                    Else
+                        Click(f, "OK")
+                    End If
+                End Sub)
+            Assert.StartsWith("Select Device File to Display|Invalid entry.", dialogs(1))
+            Assert.False(VZ80)
+        End Using
     End Sub
 
     <Fact>

@@ -8,6 +8,8 @@ Public Class MimicTests
     Public Sub MimicConnectsAndDisconnectsAndItsPortIsOfferedAtTheNextStart()
         Using device As New StandInDevice(), mimic As New StandInDevice("--mimic")
             Using form = OpenTerminal()
+                ' The echo of a device connected before is back after the Mimic.
+                Echo = True
                 Dim dialogs = ConnectMimic(form, mimic)
                 Assert.Contains(dialogs, Function(d) d.StartsWith("Mimic Connection|") AndAlso d.Contains("Make sure the Mimic"))
                 Assert.Equal("Mimic Connected", form.EmbosserStatusLabel.Text)
@@ -27,6 +29,7 @@ Public Class MimicTests
                 Assert.True(form.MnuMimicConnect.Enabled)
                 Assert.True(form.MnuMBConnect.Enabled)
                 Assert.Equal("&Send Text File to Device...", form.MnuSendText.Text)
+                Assert.True(Echo)
             End Using
             ' At the next start the Mimic's port, listed after the device's, is the one chosen;
             ' cancelling the check dialog connects nothing and shows no alert.

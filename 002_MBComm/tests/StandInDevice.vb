@@ -48,6 +48,12 @@ Friend Class StandInDevice
         process.WaitForExit()
     End Sub
 
+    ''' <summary>Ends the stand-in with SIGTERM, on which it takes its port off the registry.</summary>
+    Friend Sub Terminate()
+        Diagnostics.Process.Start("kill", "-TERM " & process.Id).WaitForExit()
+        process.WaitForExit()
+    End Sub
+
     ''' <summary>The Mimic's send key: the stand-in sends its current file (SIGUSR1).</summary>
     Friend Sub PressSend()
         Diagnostics.Process.Start("kill", "-USR1 " & process.Id).WaitForExit()

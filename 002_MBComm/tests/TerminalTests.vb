@@ -84,6 +84,15 @@ Public Class TerminalTests
             ChatWithEcho(form, device, "hi")
             Assert.Equal("hi", form.TxtTerm.Text)
             AssertTyped("hi", device)
+            ' Started in a folder it cannot write to, the program shows the echo without its input log.
+            Dim folder = Environment.CurrentDirectory
+            Environment.CurrentDirectory = "/proc"
+            Try
+                Type(form, "!")
+                Assert.True(WaitFor(Function() form.TxtTerm.Text = "hi!"))
+            Finally
+                Environment.CurrentDirectory = folder
+            End Try
         End Using
     End Sub
 
@@ -137,6 +146,11 @@ Public Class TerminalTests
             Assert.Equal(folder, MBUtils.Options.Paths.SaveTextPath)
             ' Saved: clearing asks nothing.
             Assert.Empty(Answering(Sub() form.MnuClearScreen.PerformClick(), Answer("Cancel")))
+            ' A folder that cannot be written: the error shows.
+            Type(form, "d")
+            Assert.True(WaitFor(Function() form.TxtTerm.Text.EndsWith("d")))
+            Dim dialogs = Answering(Sub() form.MnuSaveScreen.PerformClick(), Answer("OK", "/proc/screen.txt"))
+            Assert.Equal(2, dialogs.Count)
         End Using
         Directory.Delete(folder, True)
     End Sub

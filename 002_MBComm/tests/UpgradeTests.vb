@@ -107,6 +107,22 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub TheModelConfirmedForATestVersionIsSelectedAgainNextTime()
+        Using form = OpenTerminal()
+            Dim writerPlus As Boolean
+            For Each confirm In {True, False}
+                Answering(Sub() PagingSet.DefInstance.ShowDialog(form),
+                    Sub(f)
+                        writerPlus = CType(f, PagingSet).VersionWriterPlus.Checked
+                        CType(f, PagingSet).VersionWriterPlus.Checked = True
+                        Click(f, If(confirm, "OK", "Cancel"))
+                    End Sub)
+            Next
+            Assert.True(writerPlus)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HexToBinFillsGapsWrapsHighAddressesAndChecksEachLine()
         Using form = OpenTerminal()
             Dim bin = Path.GetTempFileName()
@@ -151,6 +167,8 @@ Public Class UpgradeTests
             Assert.Equal("True older", conflict("V900209", "V910205", "No"))
             Assert.Equal("False older", conflict("V910204", "V910205", "Yes"))
             Assert.Equal("False", conflict("V920306", "V910205", "No"))
+            ' A newer main version is newer whatever its minor part.
+            Assert.Equal("False", conflict("V920101", "V910205", "No"))
             ' Without a leading V the main version is the first three digits.
             Assert.Equal("False", conflict("1050306", "V910205", "No"))
             Assert.Equal("True older", conflict("0900306", "V910205", "No"))
