@@ -152,8 +152,8 @@ Friend Class TextParser
                 End If
             End If
         Loop
-        ' A command still being built when Data ends passes through as text.
-        Return NewData & NewCommand
+        ' A command still being built when Data ends is not added to the result.
+        Return NewData
 
 
     End Function
