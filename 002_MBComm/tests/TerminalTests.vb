@@ -146,11 +146,6 @@ Public Class TerminalTests
             Assert.Equal(folder, MBUtils.Options.Paths.SaveTextPath)
             ' Saved: clearing asks nothing.
             Assert.Empty(Answering(Sub() form.MnuClearScreen.PerformClick(), Answer("Cancel")))
-            ' A folder that cannot be written: the error shows.
-            Type(form, "d")
-            Assert.True(WaitFor(Function() form.TxtTerm.Text.EndsWith("d")))
-            Dim dialogs = Answering(Sub() form.MnuSaveScreen.PerformClick(), Answer("OK", "/proc/screen.txt"))
-            Assert.Equal(2, dialogs.Count)
         End Using
         Directory.Delete(folder, True)
     End Sub
@@ -227,7 +222,12 @@ Public Class TerminalTests
             form.TxtTerm.Text = "abc"
             Answering(Sub() form.MnuFileExit.PerformClick(), Answer("Yes"))
             Assert.False(form.IsDisposed)
-            Answering(Sub() form.MnuFileExit.PerformClick(), Answer("Yes", "/proc/screen.txt"))
+            ' The save that cannot be written shows its error, answered with OK.
+            Dim dialogs = Answering(Sub() form.MnuFileExit.PerformClick(),
+                Sub(f)
+                    If FindAll(f).OfType(Of Button).Any(Function(b) b.Text = "OK") Then Click(f, "OK") Else Answer("Yes", "/proc/screen.txt")(f)
+                End Sub)
+            Assert.Equal(3, dialogs.Count)
             Assert.False(form.IsDisposed)
             ' The folder is kept before the write fails.
             Assert.Equal("/proc", MBUtils.Options.Paths.SaveTextPath)
