@@ -136,10 +136,17 @@ Public Class MemoryTests
         Dim target = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".txt")
         Using device As New StandInDevice(Files("EMPTY", "")), form = OpenTerminal()
             Connect(form, device)
+            ' The progress window shows while the file comes.
+            Dim shown = False
+            Dim poll As New Timer With {.Interval = 50}
+            AddHandler poll.Tick, Sub() shown = shown OrElse Application.OpenForms.OfType(Of ProgressWindow).Any(Function(p) p.Visible)
+            poll.Start()
             Answering(Sub() form.MnuReceiveFile.PerformClick(), AfterLoad(
                 Sub(f)
                     If TypeOf f Is MBDirView Then Click(f, "OK") Else ChooseFile(f, target, "Save")
                 End Sub))
+            poll.Dispose()
+            Assert.True(shown)
             WaitFor(Function() device.Logged("CMD").Contains("pr EMPTY"))
             Assert.Contains("pr EMPTY", device.Logged("CMD"))
             Disconnect(form)

@@ -56,6 +56,14 @@ Public Class ToolsTests
         Assert.Equal("en", Utils.LanguageTagToCulture(1041).Name)
     End Sub
 
+    ''' <summary>
+    ''' The terminal fills the window between the toolbar and the status bar, not one line: the
+    ''' bars' heights depend on the fonts installed, so more than half the window counts.
+    ''' </summary>
+    Private Shared Function Fills(form As FrmTerminal) As Boolean
+        Return form.TxtTerm.Height > form.ClientRectangle.Height \ 2
+    End Function
+
     <Fact>
     Public Sub ChosenTerminalFontIsKeptForTheNextStart()
         Try
@@ -69,17 +77,17 @@ Public Class ToolsTests
                           End Sub)
                 Assert.Equal(14, form.TxtTerm.Font.Size)
                 ' The terminal keeps filling the window, toolbar to status bar.
-                Assert.True(WaitFor(Function() form.TxtTerm.Height > 500), form.TxtTerm.Height.ToString())
+                Assert.True(WaitFor(Function() Fills(form)), form.TxtTerm.Height.ToString())
             End Using
             Using form = OpenTerminal()
                 Assert.Equal(14, form.TxtTerm.Font.Size)
-                Assert.True(WaitFor(Function() form.TxtTerm.Height > 500), form.TxtTerm.Height.ToString())
+                Assert.True(WaitFor(Function() Fills(form)), form.TxtTerm.Height.ToString())
                 ' A font of the braille font list sets the terminal font at the same size; no
                 ' installed font here has "braille" in its name, so the item is made as Load makes it.
                 Dim item As New MenuItem("DejaVu Sans Mono")
                 form.GetType().GetMethod("MenuItemFontName_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {item, EventArgs.Empty})
                 Assert.Equal(("DejaVu Sans Mono", 14.0F), (form.TxtTerm.Font.Name, form.TxtTerm.Font.Size))
-                Assert.True(WaitFor(Function() form.TxtTerm.Height > 500), form.TxtTerm.Height.ToString())
+                Assert.True(WaitFor(Function() Fills(form)), form.TxtTerm.Height.ToString())
                 Assert.StartsWith("DejaVu Sans Mono", MBUtils.Options.TerminalFont)
             End Using
         Finally
