@@ -28,9 +28,8 @@ namespace MBUtils
                 dlg.ValidateNames = true;
                 dlg.FileName = filename;
                 // Passing the parent makes the dialog modal to that form.
-                DialogResult result = dlg.ShowDialog(parent);
                 // Any result other than OK, including closing the dialog, returns null.
-                if (result == DialogResult.OK)
+                if (dlg.ShowDialog(parent) == DialogResult.OK)
                 {
                     return dlg.FileName;
                 }

@@ -52,8 +52,7 @@ namespace MBUtils
             RegistryKey key = Registry.CurrentUser.OpenSubKey(MBCOMM_REGISTRY_KEY_NAME);
             if (key != null)
             {
-                object o = key.GetValue(name);
-                return o;
+                return key.GetValue(name);
             }
             return null;
         }
@@ -201,7 +200,7 @@ namespace MBUtils
                     string name;
                     if (key != null)
                     {
-                        name = key.GetValue("Port").ToString(); ;
+                        name = key.GetValue("Port").ToString();
                         key.Close();
                     }
                     else
