@@ -58,13 +58,11 @@ Class FileHandler
     ''' </summary>
     Friend Shared Function ReConvertBytes(ByVal bytes() As Byte, ByVal resultEncoding As System.Text.Encoding, Optional ByVal inputCodePage As Integer = 1250) As Byte()
         Dim sourceEncoding As Encoding = Encoding.GetEncoding(inputCodePage)
-        Dim result() As Byte = Encoding.Convert(sourceEncoding, resultEncoding, bytes)
-        Return result
+        Return Encoding.Convert(sourceEncoding, resultEncoding, bytes)
     End Function
     Friend Shared Function ConvertBytes(ByVal bytes() As Byte, ByVal inputEncoding As Encoding, Optional ByVal outputCodePage As Integer = 1250) As Byte()
         Dim resultEncoding As Encoding = Encoding.GetEncoding(outputCodePage)
-        Dim result() As Byte = Encoding.Convert(inputEncoding, resultEncoding, bytes)
-        Return result
+        Return Encoding.Convert(inputEncoding, resultEncoding, bytes)
     End Function
     ''' <summary>
     ''' The device file name EBDNO is shared by the delete, begin and print commands, so all three
@@ -191,40 +189,40 @@ Class FileHandler
         If Index = 128 Then
             'euro je na adrese 128
             Return 223
-        ElseIf Index = 247 And Not (ValidLanguage = 14 Or ValidLanguage = 23) Then
+        ElseIf Index = 247 And Not (ValidLanguage = Constants.GreekLanguage Or ValidLanguage = Constants.ArabicLanguage) Then
             'divide je na adrese 247 
             Return 246
-        ElseIf Index = 245 And ValidLanguage = 13 Then
+        ElseIf Index = 245 And ValidLanguage = Constants.FinnishLanguage Then
             Return 224
-        ElseIf Index = 246 And ValidLanguage = 13 Then
+        ElseIf Index = 246 And ValidLanguage = Constants.FinnishLanguage Then
             Return 225
-        ElseIf Index = 252 And ValidLanguage = 13 Then
+        ElseIf Index = 252 And ValidLanguage = Constants.FinnishLanguage Then
             Return 226
-        ElseIf Index = 255 And ValidLanguage = 13 Then
+        ElseIf Index = 255 And ValidLanguage = Constants.FinnishLanguage Then
             Return 227
-        ElseIf Index = 164 And ValidLanguage = 12 Then
+        ElseIf Index = 164 And ValidLanguage = Constants.DutchLanguage Then
             Return 251
-        ElseIf ValidLanguage = 14 Then
+        ElseIf ValidLanguage = Constants.GreekLanguage Then
             ' 193..254 map to GreekCharacterMap(0..61); 192 and 255 stay as they are.
             If Index > 192 And Index < 255 Then
                 Return Constants.GreekCharacterMap(Index - 193)
             Else
                 Return Index
             End If
-        ElseIf ValidLanguage = 25 Then
+        ElseIf ValidLanguage = Constants.RussianLanguage Then
             If Index >= 224 Then
                 ' 224 becomes 192 and 255 becomes 223.
                 Return CByte(Index - 32)
             Else
                 Return Index
             End If
-        ElseIf ValidLanguage = 5 And Index = 161 Then
+        ElseIf ValidLanguage = Constants.SpanishLanguage And Index = 161 Then
             Return 197
-        ElseIf ValidLanguage = 5 And Index = 191 Then
+        ElseIf ValidLanguage = Constants.SpanishLanguage And Index = 191 Then
             Return 198
-        ElseIf ValidLanguage = 4 And Index = 140 Then
+        ElseIf ValidLanguage = Constants.FrenchLanguage And Index = 140 Then
             Return 159
-        ElseIf Not (ValidLanguage = 17 Or ValidLanguage = 26 Or ValidLanguage = 23 Or ValidLanguage = 20 Or ValidLanguage = 27 Or ValidLanguage = 28) Then
+        ElseIf Not (ValidLanguage = Constants.PolishLanguage Or ValidLanguage = Constants.SriLankaLanguage Or ValidLanguage = Constants.ArabicLanguage Or ValidLanguage = Constants.CzechLanguage Or ValidLanguage = Constants.LatvianLanguage Or ValidLanguage = Constants.SlovenianLanguage) Then
             ' 161..255 map to EuropeanCharacterMap(0..94), so the table needs 95 entries.
             If Index >= 161 And Index <= 261 Then
                 Return Constants.EuropeanCharacterMap(Index - 161)
@@ -244,10 +242,9 @@ Class FileHandler
     Friend Shared Sub SendTextFile(ByVal localFileName As String, ByVal sendFileName As String, ByRef terminal As FrmTerminal, ByRef AxMSCom As MBSerialPort)
         Dim to_mimic As Boolean = False
         Dim lFileSize As Integer
-        Dim Title As String
+        Dim localPath As String
         On Error Resume Next
-        Title = localFileName
-        sendFileName = sendFileName
+        localPath = localFileName
         If Err.Number <> 0 Then
             MsgBox(ErrorToString, MsgBoxStyle.Exclamation)
         Else
@@ -256,7 +253,7 @@ Class FileHandler
             ' This must be reset here: the previous send left CancelSend True, which would end the
             ' send loop at once.
             CancelSend = False
-            Dim fFileInfo As New System.IO.FileInfo(Title)
+            Dim fFileInfo As New System.IO.FileInfo(localPath)
             ' The size only seeds the bar maximum; SendFileToTutor replaces it.
             lFileSize = CInt(fFileInfo.Length)
             Dim transmissionTitle As String = My.Resources.Strings.SendFileToDevice
@@ -284,7 +281,7 @@ Class FileHandler
             terminal.SentCharactersCount = 0 ' on start nothing is send yet
             If terminal.AccessibleName = "usb" Then
                 terminal.StartTiming()
-                SendFileToTutor(Title, AxMSCom, terminal)
+                SendFileToTutor(localPath, AxMSCom, terminal)
                 terminal.Timer3.Enabled = False
                 terminal.Timer3.Interval = 200
                 terminal.Timer3.Enabled = True
@@ -293,7 +290,7 @@ Class FileHandler
                 Loop
             Else
                 terminal.StartTiming()
-                SendFileToTutor(Title, AxMSCom, terminal)
+                SendFileToTutor(localPath, AxMSCom, terminal)
             End If
             ' A file that could not be read or a failed port write ends the send with its error.
             If Err.Number <> 0 Then MsgBox(ErrorToString, MsgBoxStyle.Exclamation)

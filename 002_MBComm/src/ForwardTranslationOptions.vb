@@ -28,7 +28,7 @@ Public Class ForwardTranslationOptions
         StartPosition = FormStartPosition.CenterParent
         Text = My.Resources.Strings.ForwardTranslationOptions
 
-        Select Case fileHandler.LastForward
+        Select Case FileHandler.LastForward
             Case 0
                 NoForwardTranslation.Checked = True
             Case 1
@@ -52,20 +52,20 @@ Public Class ForwardTranslationOptions
         ' LastForward is 0 for none, 1 for grade 1 and 2 for grade 2. Both settings are stored
         ' before the commands are sent.
         If ForwardTranslationOn.Checked Then
-            fileHandler.LastForward = 1
-            fileHandler.ForwardTranslation = True
+            FileHandler.LastForward = 1
+            FileHandler.ForwardTranslation = True
             SendCommand(Commands.FORWARD_GRADE_1, 0, False, True)
             SendCommand(Commands.FORWARD_TRANSLATION, 0, False, True)
 
         ElseIf ForwardGrade2.Checked Then
-            fileHandler.LastForward = 2
-            fileHandler.ForwardTranslation = True
+            FileHandler.LastForward = 2
+            FileHandler.ForwardTranslation = True
             SendCommand(Commands.FORWARD_GRADE_2, 0, False, True)
             SendCommand(Commands.FORWARD_TRANSLATION, 0, False, True)
 
         Else 'no forward translation selected
-            fileHandler.LastForward = 0
-            fileHandler.ForwardTranslation = False
+            FileHandler.LastForward = 0
+            FileHandler.ForwardTranslation = False
         End If
         ' Setting DialogResult closes the modal dialog; Cancel leaves both settings unchanged.
         DialogResult = DialogResult.OK

@@ -52,7 +52,7 @@ Friend Class MBDirView
         Length = name.Length
         If Length = 0 Then Return 5
         name = name.ToUpper
-        Ch = Asc(name.Chars(CInt(0)))
+        Ch = Asc(name.Chars(0))
         ' After ToUpper, the first character must be A–Z (codes 65–90) or one of the codes 35 and
         ' 44. Anything else returns 2.
         If (((Ch < 65) And (Ch <> 35) And (Ch <> 44)) Or (Ch > 90)) Then Return 2
@@ -130,8 +130,7 @@ Friend Class MBDirView
             ' below.
             For i As Integer = 0 To DirLen - 1
                 buf = DirTxt(i)
-                Dim a As Integer = buf.IndexOf(" ")
-                buf = buf.Substring(0, a)
+                buf = buf.Substring(0, buf.IndexOf(" "))
                 If buf.Length = MySrcDstFileName.Length Then
                     buf = buf.ToUpper()
                     MySrcDstFileName = MySrcDstFileName.ToUpper()

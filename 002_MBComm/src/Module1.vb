@@ -569,7 +569,7 @@ Module Module1
                     If CountPos = -1 Then CountPos = 0
                     ' The version text runs from Cont1 to the end of the line; the first two
                     ' space-separated words are then dropped.
-                    versionText = SubStr(TmpStr, Cont1, CType(CountPos - Cont1, Short))
+                    versionText = SubStr(TmpStr, Cont1, CountPos - Cont1)
                     Cont1 = versionText.IndexOf(" ")
                     If Cont1 = -1 Then Cont1 = 0
                     versionText = SubStr(versionText, Cont1 + 1, 0)
@@ -632,25 +632,25 @@ Module Module1
                                     CountPos += 2
                                 Else
                                     If SubStr(TmpStr, CountPos, 7) = "ENGLISH" Then
-                                        ValidLanguage = 3
+                                        ValidLanguage = Constants.EnglishLanguage
                                         ' InterfaceLanguage takes Windows locale IDs. The coded
                                         ' English name sets the language number but leaves
                                         ' InterfaceLanguage unchanged.
-                                        InterfaceLanguage = &H409
+                                        InterfaceLanguage = Constants.LanguageCodeEnglish
                                     ElseIf SubStr(TmpStr, CountPos, 5) = "5GLI%" Then
-                                        ValidLanguage = 3
+                                        ValidLanguage = Constants.EnglishLanguage
                                     ElseIf SubStr(TmpStr, CountPos, 8) = "FRAN&AIS" Then
-                                        ValidLanguage = 4
-                                        InterfaceLanguage = &H40C
+                                        ValidLanguage = Constants.FrenchLanguage
+                                        InterfaceLanguage = Constants.LanguageCodeFrench
                                     ElseIf SubStr(TmpStr, CountPos, 7) = "SPANISH" Then
-                                        ValidLanguage = 5
-                                        InterfaceLanguage = &H40A
+                                        ValidLanguage = Constants.SpanishLanguage
+                                        InterfaceLanguage = Constants.LanguageCodeSpanish
                                     ElseIf SubStr(TmpStr, CountPos, 8) = "ITALIANO" Then
-                                        ValidLanguage = 6
-                                        InterfaceLanguage = &H410
+                                        ValidLanguage = Constants.ItalianLanguage
+                                        InterfaceLanguage = Constants.LanguageCodeItalian
                                     ElseIf SubStr(TmpStr, CountPos, 6) = "POLISH" Then
-                                        ValidLanguage = 17
-                                        InterfaceLanguage = &H415
+                                        ValidLanguage = Constants.PolishLanguage
+                                        InterfaceLanguage = Constants.LanguageCodePolish
                                     Else
                                         ValidLanguage = 0
                                     End If
@@ -659,8 +659,8 @@ Module Module1
                                     ' English with TaiwanSpecial uses double braces. Every other
                                     ' result, including no match, selects single braces and clears
                                     ' TaiwanSpecial.
-                                    If Not (ValidLanguage = 6 Or ValidLanguage = 17) Then
-                                        If ValidLanguage = 3 Then
+                                    If Not (ValidLanguage = Constants.ItalianLanguage Or ValidLanguage = Constants.PolishLanguage) Then
+                                        If ValidLanguage = Constants.EnglishLanguage Then
                                             If TaiwanSpecial Then
                                                 StartCmd = "{{"
                                                 EndCmd = "}}"
@@ -714,15 +714,15 @@ Module Module1
     Private Sub NVersionRout1()
         Dim Cont1, Cont2 As Short, Cont3 As Short
         Dim NumV(130) As Integer
-        Dim loopCount As Short
+        Dim fieldLength As Short
 
         Cont2 = 0
         Cont3 = CType(TmpStr.Length, Short)
         ' Each field is consumed together with its comma, so Cont2 always advances while text
         ' remains.
         Do Until Cont2 >= Cont3
-            NumV(Cont1) = GetInt(SubStr(TmpStr, Cont2, 0), loopCount)
-            Cont2 += loopCount
+            NumV(Cont1) = GetInt(SubStr(TmpStr, Cont2, 0), fieldLength)
+            Cont2 += fieldLength
             Cont1 += 1
         Loop
 
@@ -731,7 +731,7 @@ Module Module1
         DevInfo(4) = NumV(0)
         ' Double-brace delimiters are used for code table 0, 8 to 12 or 19, or for language field
         ' 26.
-        If NumV(0) = 0 Or NumV(0) >= 8 And NumV(0) <= 12 Or NumV(0) = 19 Or NumV(8) = 26 Then
+        If NumV(0) = 0 Or NumV(0) >= 8 And NumV(0) <= 12 Or NumV(0) = 19 Or NumV(8) = Constants.SriLankaLanguage Then
             StartCmd = "{{"
             EndCmd = "}}"
         End If
@@ -783,7 +783,7 @@ Module Module1
             Advance = NumV(28) = 1
         End If
         ' For Polish, code table 10 is stored as 1 and every other table as 0.
-        If ValidLanguage = 17 Then
+        If ValidLanguage = Constants.PolishLanguage Then
             If DevInfo(4) = 10 Then
                 DevInfo(4) = 1
             Else
@@ -1093,29 +1093,29 @@ Module Module1
         On Error Resume Next
         position = source.IndexOf(vbCr)
         If position = -1 Then position = source.Length
-        Dim lineText As String = SubStr(source, 0, position), LenTerm As Short, CountPos As Short, hasDecimalPoint As Boolean, ascVal As Integer
-        Dim s1 As String = Nothing
+        Dim lineText As String = SubStr(source, 0, position), LenTerm As Short, CountPos As Short, hasNumberSign As Boolean, ascVal As Integer
+        Dim digits As String = Nothing
         CountPos = lineText.IndexOf("#")
         If CountPos = -1 Then
             CountPos = 0
         Else
             CountPos += 1
-            hasDecimalPoint = True
+            hasNumberSign = True
         End If
 
         LenTerm = lineText.Length
         Do Until CountPos >= LenTerm
-            ascVal = CType(Asc(CType(lineText.Chars(CountPos), Char)), Short)
-            If hasDecimalPoint Then
+            ascVal = CType(Asc(lineText.Chars(CountPos)), Short)
+            If hasNumberSign Then
                 If ascVal >= 65 And ascVal <= 73 Then
-                    s1 += Chr(ascVal - 16)
+                    digits += Chr(ascVal - 16)
                 ElseIf ascVal = 74 Then
-                    s1 += "0"
+                    digits += "0"
                 ElseIf ascVal = 49 Then
-                    s1 += "."
+                    digits += "."
                 End If
             ElseIf ascVal >= 48 And ascVal <= 57 Or ascVal = 46 Then
-                s1 += Chr(ascVal)
+                digits += Chr(ascVal)
             End If
             CountPos += 1
         Loop
@@ -1123,12 +1123,12 @@ Module Module1
         position += 2
         ' A dotted value is returned in tenths: "2.5", or the coded "#B1E", gives 25. Without a
         ' dot, the number is returned as is.
-        CountPos = CType(s1.IndexOf("."), Short)
+        CountPos = CType(digits.IndexOf("."), Short)
         If CountPos = -1 Then
-            DigitConvert = Integer.Parse(s1)
+            DigitConvert = Integer.Parse(digits)
         Else
-            LenTerm = CType(s1.Length, Short)
-            DigitConvert = (Integer.Parse(SubStr(s1, 0, CountPos)) * 10 + Integer.Parse(SubStr(s1, CountPos + 1, 0)))
+            LenTerm = CType(digits.Length, Short)
+            DigitConvert = (Integer.Parse(SubStr(digits, 0, CountPos)) * 10 + Integer.Parse(SubStr(digits, CountPos + 1, 0)))
         End If
     End Function
 
@@ -1148,11 +1148,11 @@ Module Module1
     ''' </summary>
     Public Function ScanScreenString(source As String, enc As System.Text.Encoding) As String
         Dim sb As New Text.StringBuilder(source)
-        Dim count As Integer, temp As Integer, final As Integer
+        Dim count As Integer, sourceCode As Integer, final As Integer
         For count = 0 To source.Length - 1 Step 2
-            temp = enc.GetBytes(source.Chars(count))(0)
-            final = FileHandler.ScanCharacterMap(temp)
-            Trace.TraceInformation("{0:x}-{1:x}-{2}", temp, final, temp - final)
+            sourceCode = enc.GetBytes(source.Chars(count))(0)
+            final = FileHandler.ScanCharacterMap(sourceCode)
+            Trace.TraceInformation("{0:x}-{1:x}-{2}", sourceCode, final, sourceCode - final)
             sb.Chars(count) = Chr(final)
         Next
         Return sb.ToString

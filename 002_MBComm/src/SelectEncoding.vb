@@ -37,8 +37,8 @@ Friend Class SelectEncoding
 
         EncodingGroup.Text = My.Resources.Strings.Encoding
 
-        ConfirmButton.Text = (My.Resources.Strings.NextI)
-        CancellButton.Text = (My.Resources.Strings.Cancel)
+        ConfirmButton.Text = My.Resources.Strings.NextI
+        CancellButton.Text = My.Resources.Strings.Cancel
 
         ' Clear any result left over from an earlier run of the reused instance.
         DialogResult = DialogResult.None

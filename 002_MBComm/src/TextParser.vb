@@ -7,17 +7,17 @@ Friend Class TextParser
     ''' can hold.
     ''' </summary>
     Friend Shared Function ClearTextForDisplay(ByVal IncomingString As String) As String
-        Dim ST, Dest As Encoding
+        Dim codePageEncoding As Encoding
         Dim Bytes(), OBytes() As Byte
-        Dim CodePoint As Integer
+        Dim codePageNumber As Integer
 
-        If (BootVersion) Or (ValidLanguage = 26) Or (ValidLanguage = 20) Then
+        If (BootVersion) Or (ValidLanguage = Constants.SriLankaLanguage) Or (ValidLanguage = Constants.CzechLanguage) Then
             Return IncomingString
         Else
-            CodePoint = FileHandler.CurrentEncoding
-            ST = Encoding.GetEncoding(CodePoint)
-            Bytes = ST.GetBytes(IncomingString)
-            OBytes = FileHandler.ReConvertBytes(Bytes, Encoding.UTF8, CodePoint)
+            codePageNumber = FileHandler.CurrentEncoding
+            codePageEncoding = Encoding.GetEncoding(codePageNumber)
+            Bytes = codePageEncoding.GetBytes(IncomingString)
+            OBytes = FileHandler.ReConvertBytes(Bytes, Encoding.UTF8, codePageNumber)
             Return Encoding.UTF8.GetString(OBytes)
         End If
     End Function
@@ -59,7 +59,7 @@ Friend Class TextParser
     ''' </summary>
     Friend Shared Function Parse(ByVal Data As String) As String
         Dim i, LimitValue As Integer
-        Dim tmpString, tmpChar As String
+        Dim tmpChar As String
         Dim NewData, NewCommand As String
         Dim BuildState As Integer
 
@@ -117,7 +117,7 @@ Friend Class TextParser
                                         End If
                                         ' This runs after the parameter-17 assignment, so under
                                         ' language 17 that case ends with DevInfo(4) = 0.
-                                        If ValidLanguage = 17 Then
+                                        If ValidLanguage = Constants.PolishLanguage Then
                                             If DevInfo(4) = 10 Then
                                                 DevInfo(4) = 1
                                             Else

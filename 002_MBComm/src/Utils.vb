@@ -6,8 +6,7 @@ Imports System.Globalization
 Public Class Utils
 
     ''' <summary>
-    ''' 1053 is written as a literal, and both functions below map it to Swedish. 2052 is
-    ''' handled by both functions but is not offered in this list.
+    ''' 2052 is handled by both functions below but is not offered in this list.
     ''' </summary>
     Friend Shared AvailableLanguages As New List(Of Integer) _
     From {Constants.LanguageCodeGerman,
@@ -19,7 +18,7 @@ Public Class Utils
           Constants.LanguageCodeDutch,
           Constants.LanguageCodePolish,
           Constants.LanguageCodePortuguese,
-          1053,
+          Constants.LanguageCodeSwedish,
           Constants.LanguageCodeSlovenian,
           Constants.LanguageCodeLatvian
     }
@@ -39,7 +38,7 @@ Public Class Utils
             Case Constants.LanguageCodeDutch : Return My.Resources.Strings.Dutch
             Case Constants.LanguageCodePolish : Return My.Resources.Strings.Polish
             Case Constants.LanguageCodePortuguese : Return My.Resources.Strings.Portuguese
-            Case 1053 : Return My.Resources.Strings.Swedish
+            Case Constants.LanguageCodeSwedish : Return My.Resources.Strings.Swedish
             Case Constants.LanguageCodeSlovenian : Return My.Resources.Strings.Slovenian
             Case Constants.LanguageCodeLatvian : Return My.Resources.Strings.Latvian
             Case 2052 : Return My.Resources.Strings.Chinese
@@ -64,7 +63,7 @@ Public Class Utils
             Case Constants.LanguageCodeDutch : Return New CultureInfo("nl")
             Case Constants.LanguageCodePolish : Return New CultureInfo("pl")
             Case Constants.LanguageCodePortuguese : Return New CultureInfo("pt")
-            Case 1053 : Return New CultureInfo("sv")
+            Case Constants.LanguageCodeSwedish : Return New CultureInfo("sv")
             Case Constants.LanguageCodeSlovenian : Return New CultureInfo("sl")
             Case Constants.LanguageCodeLatvian : Return New CultureInfo("lv")
             Case 2052 : Return New CultureInfo("zh")
