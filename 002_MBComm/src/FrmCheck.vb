@@ -36,7 +36,7 @@ Friend Class FrmCheck
             End If
             DefInstance = m_vb6FormDefInstance
         End Get
-        Set(ByVal Value As frmCheck)
+        Set(ByVal Value As FrmCheck)
             m_vb6FormDefInstance = Value
         End Set
     End Property

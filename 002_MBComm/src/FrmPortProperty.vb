@@ -62,43 +62,43 @@ Public Class FrmPortProperty
         StopBitsCombo.SelectedIndex = StopBitToIndex(FrmTerminal.DefInstance.AxMSCom.StopBits)
 
         ' iFlow starts from the port's current handshake, so pressing OK without clicking a flow
-        ' option writes the same value back. The numbers 0 to 3 must match the four Click
+        ' option writes the same value back. The Handshake values must match the four Click
         ' handlers.
         iFlow = FrmTerminal.DefInstance.AxMSCom.Handshake
 		Select Case iFlow
-			Case 0
+			Case Handshake.None
 				FlowOptionNone.Checked = True
-			Case 1
+			Case Handshake.XOnXOff
 				OptFlow1.Checked = True
-			Case 2
+			Case Handshake.RequestToSend
 				FlowOptionHardware.Checked = True
-			Case 3
+			Case Handshake.RequestToSendXOnXOff
 				OptFlow3.Checked = True
 		End Select
         CheckBoxSafeUSB.Checked = Options.Caltelio.Port.USBReliableTransfer
     End Sub
 
 	Private Sub ClickFlowHardware(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionHardware.Click
-		iFlow = 2
+		iFlow = Handshake.RequestToSend
 	End Sub
 
-	Private Sub ClickFlow1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow1.Click
-		iFlow = 1
+	Private Sub ClickFlowXonXoff(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow1.Click
+		iFlow = Handshake.XOnXOff
 	End Sub
 
 	Private Sub ClickFlowNone(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionNone.Click
-		iFlow = 0
+		iFlow = Handshake.None
 	End Sub
 
-	Private Sub ClickFlow3(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow3.Click
-		iFlow = 3
+	Private Sub ClickFlowXonRts(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow3.Click
+		iFlow = Handshake.RequestToSendXOnXOff
 	End Sub
 
 	''' <summary>
 	''' If the speed text is not a whole number, Convert.ToInt32 throws on the first line, before
 	''' any setting is applied.
 	''' </summary>
-	Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+	Private Sub ConfirmClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' set the baud rate
         PortParams.BaudRate = System.Convert.ToInt32(SpeedCombo.Text)
         FrmTerminal.DefInstance.AxMSCom.Handshake = iFlow

@@ -20,7 +20,7 @@ Public Class FrmUpdate
         NoChange = True
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ConfirmButton.Click
+    Private Sub ConfirmButton_Click(sender As Object, e As EventArgs) Handles ConfirmButton.Click
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
