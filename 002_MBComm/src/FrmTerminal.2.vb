@@ -61,7 +61,7 @@ Partial Friend Class FrmTerminal
 			CaltelioStatusLabel.Text = My.Resources.Strings.DeviceDisconnected
 		End If
 		
-		SetText0Width()
+		ArrangeStatusLabels()
         SbrStatus.Panels.Item(0).ToolTipText = My.Resources.Strings.StatusLabel
         SbrStatus.Panels.Item(0).Text = If(MnuChatMode.Checked, My.Resources.Strings.ChatModeOn, My.Resources.Strings.ChatModeOff)
 		Settings.ToolTipText = My.Resources.Strings.SoftwareVersion
@@ -87,14 +87,14 @@ Partial Friend Class FrmTerminal
             Dim digit As Short
             If (shift And 4) <> 0 Then
                 Dim code As Short
-                ' The low bit of GetKeyState is the toggle state of key 144. When it is set,
+                ' The low bit of GetKeyState is the toggle state of VK_NUMLOCK. When it is set,
                 ' keypad digits arrive as NumPad0-NumPad9. Otherwise they arrive as the navigation
                 ' keys mapped below.
-                If (NativeMethods.GetKeyState(144) And 1) <> 0 Then
+                If (NativeMethods.GetKeyState(VK_NUMLOCK) And 1) <> 0 Then
                     If keyCode >= Keys.NumPad0 And keyCode <= Keys.NumPad9 Then
-                        ' Keys.NumPad0 is 96, so subtracting 96 gives the digit. Typing 1, 6, 5
+                        ' Subtracting Keys.NumPad0 (96) gives the digit. Typing 1, 6, 5
                         ' while Alt is held builds AltCode 0 → 1 → 16 → 165.
-                        code = CShort(AltCode * 10 + CInt(keyCode) - 96)
+                        code = CShort(AltCode * 10 + CInt(keyCode) - Keys.NumPad0)
                         ' Subtracts 256 only once. For example, 25 followed by 9 gives 259 and
                         ' becomes 3.
                         If Not (code < 256) Then code = CShort(code - 256)
@@ -311,7 +311,7 @@ Partial Friend Class FrmTerminal
                             SendCommand(MBPort & " " & Commands.MODE_ON, 0, False, True)
                         End If
                     End If
-                    If ValidLanguage = 24 Then TestVer = 1
+                    If ValidLanguage = Constants.KoreanLanguage Then TestVer = 1
                     MnuChatMode.Checked = True
                     TxtTerm.ReadOnly = False
                     SbrStatus.Panels.Item(0).Text = My.Resources.Strings.ChatModeOn
@@ -485,8 +485,7 @@ Partial Friend Class FrmTerminal
                 Application.DoEvents()
                 If ValidPort Then
                     If MBPort <> "s1" Then
-                        Dim bytesLeft As Integer = AxMSCom.BytesToWrite
-                        allSent = bytesLeft = 0
+                        allSent = AxMSCom.BytesToWrite = 0
                     Else
                         ' Port "s1" also waits for CTS before counting the data as sent.
                         allSent = AxMSCom.BytesToWrite = 0 And AxMSCom.CtsHolding
@@ -679,7 +678,7 @@ Partial Friend Class FrmTerminal
                         End If
                         ' When ValidLanguage is 17, DevInfo(4) collapses to 1 if the code was 10
                         ' and to 0 otherwise, replacing the value just stored.
-                        If ValidLanguage = 17 Then
+                        If ValidLanguage = Constants.PolishLanguage Then
                             If DevInfo(4) = 10 Then
                                 DevInfo(4) = 1
                             Else

@@ -152,8 +152,7 @@ LabelExit:
 		Dim help_file_path As String = My.Application.Info.DirectoryPath
 		
 		' With language 1033 the path is <app dir>\Languages\1033\MBCommHelp.chm.
-		Dim str As String = $"\Languages\{language}"
-		help_file_path += str + "\MBCommHelp.chm"
+		help_file_path += $"\Languages\{language}" + "\MBCommHelp.chm"
 		
 		If (Not System.IO.File.Exists(help_file_path)) Then
 			LaunchNewHelpFile = False
@@ -182,7 +181,7 @@ LabelExit:
 		Dim filename As String = $"{My.Application.Info.DirectoryPath}\Languages\{InterfaceLanguage}\MBCommHelp.hlp"
 		
 		If (Not System.IO.File.Exists(filename)) Then
-			If (Not LaunchNewHelpFile(1033)) Then Exit Sub
+			If (Not LaunchNewHelpFile(Constants.LanguageCodeEnglish)) Then Exit Sub
 			
 		Else
 			cmdline = $"""{My.Application.Info.DirectoryPath}\winhlp32.exe"" ""{filename}"""
@@ -450,7 +449,7 @@ LabelExit:
 					
 				CaltelioStatusLabel.Text = My.Resources.Strings.DeviceConnected
 					
-				SetText0Width()
+				ArrangeStatusLabels()
 					
 				isConnectedNetworkMB = True
 					
@@ -470,8 +469,8 @@ LabelExit:
 				' ValidLanguage 24 selects Batang at size 19. ValidLanguage 26 selects AMILA_SP at
 				' size 14, but only when BrlFontInstalled is set. All other languages keep the
 				' current font.
-				If ValidLanguage = 24 Then TxtTerm.Font = New System.Drawing.Font("Batang", 19, FontStyle.Regular) : GoTo LabelEndFontChange
-				If ValidLanguage <> 26 Then GoTo LabelEndFontChange
+				If ValidLanguage = Constants.KoreanLanguage Then TxtTerm.Font = New System.Drawing.Font("Batang", 19, FontStyle.Regular) : GoTo LabelEndFontChange
+				If ValidLanguage <> Constants.SriLankaLanguage Then GoTo LabelEndFontChange
 				If Not BrlFontInstalled Then GoTo LabelEndFontChange
 				TxtTerm.Font = New System.Drawing.Font("AMILA_SP", 14, FontStyle.Regular)
 				
@@ -481,7 +480,7 @@ LabelEndFontChange:
 				If Connected > 0 Then
 					CaltelioStatusLabel.Enabled = True
 					CaltelioStatusLabel.Text = My.Resources.Strings.DeviceDisconnected
-					SetText0Width()
+					ArrangeStatusLabels()
 					CaltelioStatusLabel.Enabled = False
 					ImgNotConnected0(0).BringToFront()
 					Connected = 0
@@ -505,7 +504,7 @@ LabelEndFontChange:
 				If BootVersion Then
 					BootVersion = False
 				Else
-					Call SendCommand(Commands.NETWORK_OFF, 0, False, True)
+					SendCommand(Commands.NETWORK_OFF, 0, False, True)
 				End If
 				
 				SendCommand(Commands.PC & " " & MBPort & " " & Commands.MODE_OFF, 1000, True, True)
@@ -557,12 +556,12 @@ LabelEndFontChange:
 		
 		CaltelioStatusLabel.Enabled = True
 		CaltelioStatusLabel.Text = My.Resources.Strings.DeviceDisconnected
-		SetText0Width()
+		ArrangeStatusLabels()
 		CaltelioStatusLabel.Enabled = False
 		
 		EmbosserStatusLabel.Enabled = True
 		EmbosserStatusLabel.Text = My.Resources.Strings.MimicDisconnected
-		SetText0Width()
+		ArrangeStatusLabels()
 		EmbosserStatusLabel.Enabled = False
 		
 		EmbosserStatusLabel.Visible = True
@@ -756,7 +755,6 @@ LabelEndFontChange:
 	End Function
 	
     Public Sub MnuMimicConnect_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles MnuMimicConnect.Click
-		Dim StrTemp As String
 		
 		' While the device is connected, this menu item toggles embossing through the image
 		' handler instead of connecting the Mimic.
@@ -771,9 +769,7 @@ LabelEndFontChange:
 		If Mimic_connected Then 
 				Me.Text = My.Resources.Strings.AppTitleMimicConnected
 					
-				StrTemp = " - " & AxMSCom.PortName
-			
-				Settings.Text = AxMSCom.Settings & StrTemp
+				Settings.Text = AxMSCom.Settings & " - " & AxMSCom.PortName
 				
 				Settings.ToolTipText = My.Resources.Strings.CommunicationPortSettings
 					
@@ -879,7 +875,7 @@ LabelEndFontChange:
 				
 				MaximizeBox = True
 				
-				If ValidLanguage = 24 Then
+				If ValidLanguage = Constants.KoreanLanguage Then
 					TestVer = 1
 					TxtTerm.SelectionFont = New System.Drawing.Font("Batang", 19, FontStyle.Regular)
 				End If

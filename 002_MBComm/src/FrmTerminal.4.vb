@@ -272,8 +272,8 @@ Partial Friend Class FrmTerminal
 		
 		Dim pos As Integer
 		Dim BoxTitle As String
-		Dim FilTitle As String
-		Dim Replay As String
+		Dim fileFilter As String
+		Dim defaultFileName As String
 		' A failure, such as an existing file that cannot be deleted, is caught by the Err check
 		' below, which shows it and cleans up.
 		On Error Resume Next
@@ -284,8 +284,8 @@ Partial Friend Class FrmTerminal
 		
 		If BootVersion Then
 			BoxTitle = My.Resources.Strings.UploadDeviceSoftwareFile
-            FilTitle = My.Resources.Strings.BinaryFiles + "(*.Bin)|*.Bin"
-            Replay = ".bin"
+            fileFilter = My.Resources.Strings.BinaryFiles + "(*.Bin)|*.Bin"
+            defaultFileName = ".bin"
             pos = 142
 
 		Else 
@@ -298,42 +298,42 @@ Partial Friend Class FrmTerminal
                 pos = 141
             End If
 
-			FilTitle = "Text File(*.TXT)|*.txt"
+			fileFilter = "Text File(*.TXT)|*.txt"
 			' LCase and Len read Nothing as "": a receive from the Mimic has no device file name.
-			Replay = LCase(ReceiveFileName)
+			defaultFileName = LCase(ReceiveFileName)
 			pos = Len(ReceiveFileName)
 			
             ' The extension check needs at least a one-character name plus ".xxx". Shorter names
             ' just get ".txt".
             If pos < 5 Then
-                Replay = Replay & ".txt"
+                defaultFileName = defaultFileName & ".txt"
             Else
 
                 ' Example: "NOTES.BRL" has length 9 and a dot at index 5, so its filter is chosen
                 ' from the extension. Any other three-letter extension keeps the text filter and
                 ' the name.
                 If ReceiveFileName(pos - 4) <> "."c Then
-                    Replay = Replay & ".txt"
+                    defaultFileName = defaultFileName & ".txt"
                 Else
                     If SubStr(ReceiveFileName, pos - 4,  0).ToUpper = ".BRL" Then
-                        FilTitle = "Braille File(*.BRL)|*.brl"
+                        fileFilter = "Braille File(*.BRL)|*.brl"
 
                     ElseIf SubStr(ReceiveFileName, pos - 4,  0).ToUpper = ".BMF" Then 
-                        FilTitle = "Braille Music File(*.BMF)|*.bmf"
+                        fileFilter = "Braille Music File(*.BMF)|*.bmf"
 
                     ElseIf SubStr(ReceiveFileName, pos - 4,  0).ToUpper = ".BRG" Then 
-                        FilTitle = "Braille Graphic File(*.BRG)|*.brg"
+                        fileFilter = "Braille Graphic File(*.BRG)|*.brg"
 
                     ElseIf SubStr(ReceiveFileName, pos - 4,  0).ToUpper = ".BRF" Then 
-                        FilTitle = "Duxbury Braille File(*.BRF)|*.brf"
+                        fileFilter = "Duxbury Braille File(*.BRF)|*.brf"
                     End If
                 End If
             End If
 		End If
 		
 		' GetSaveFilename of the file.
-		Dim INIPath As String = MBUtils.Options.Paths.SaveTextPath
-        SelectedFileName = Dialogs.GetSaveFilename(Me, FilTitle, BoxTitle, INIPath, Replay)
+		Dim saveFolder As String = MBUtils.Options.Paths.SaveTextPath
+        SelectedFileName = Dialogs.GetSaveFilename(Me, fileFilter, BoxTitle, saveFolder, defaultFileName)
 		IncomingFileName = SelectedFileName
 		' A cancelled dialog skips the transfer but still runs the clean-up from finish.
 		If SelectedFileName Is Nothing Then GoTo finish
@@ -362,7 +362,7 @@ Partial Friend Class FrmTerminal
         ' Read before FLength is reset to 0 below, so the progress dialog still gets the expected
         ' size.
         Dim flen = FLength
-		Dim totalTime As Integer = 0
+		Dim progressValue As Integer = 0
 		
 		If Not BootVersion Then
             dialogTitle = My.Resources.Strings.ReceivingTextFile
@@ -386,7 +386,7 @@ Partial Friend Class FrmTerminal
 				MainToolbar.Buttons("EmbossFile").Enabled = False
 				MainToolbar.Buttons("Directory").Enabled = False
             End If
-			totalTime = 1
+			progressValue = 1
 		End If
 		ReceiveNoEcho = True
 		FLength = 0
@@ -401,7 +401,7 @@ Partial Friend Class FrmTerminal
 		End If
 		
 		
-		ProgressDisplay.Display(BoxTitle, dialogTitle, IncomingFileName, progressCharText, flen, Me, hasProgress, isCancellable, totalTime)
+		ProgressDisplay.Display(BoxTitle, dialogTitle, IncomingFileName, progressCharText, flen, Me, hasProgress, isCancellable, progressValue)
 		
 		DoProcessShow = True
 		If mimicOn Then
@@ -526,19 +526,18 @@ closeLog:
 
     Private Function SaveScreen() As SaveScreenResult
         'Display a file dialog(reports whether the user presses cancel or not).
-        Dim FilTitle As String = My.Resources.Strings.TextFiles + "(*.Txt)|*.Txt"
+        Dim fileFilter As String = My.Resources.Strings.TextFiles + "(*.Txt)|*.Txt"
 
         Dim Boxtitle As String = My.Resources.Strings.SaveScreenTextToFile
-        Dim Inipath As String = MBUtils.Options.Paths.SaveTextPath
-        Dim k = MBUtils.Dialogs.GetSaveFilename(Me, FilTitle, Boxtitle, Inipath, Nothing)
-        If k Is Nothing Then
+        Dim fileName = MBUtils.Dialogs.GetSaveFilename(Me, fileFilter, Boxtitle, MBUtils.Options.Paths.SaveTextPath, Nothing)
+        If fileName Is Nothing Then
             Return SaveScreenResult.Cancelled
         End If
 
         ' The folder is remembered before writing, so it changes even when the save fails.
-        MBUtils.Options.Paths.SaveTextPath = IO.Path.GetDirectoryName(k)
+        MBUtils.Options.Paths.SaveTextPath = IO.Path.GetDirectoryName(fileName)
         Try
-            FileHandler.SaveTextFile(k, TxtTerm.Text)
+            FileHandler.SaveTextFile(fileName, TxtTerm.Text)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Return SaveScreenResult.IOError
@@ -583,7 +582,7 @@ closeLog:
     ''' when CancelSend is set.
     ''' </summary>
     Private Function HexToBin(ByVal inputFileName As String, ByVal outputFileName As String) As Boolean
-        Dim i, numread, CheckSum, Count As Integer
+        Dim i, recordAddress, CheckSum, Count As Integer
         Dim HighByteAddress As Integer
         startadd = 0
         Dim outputStream As New FileStream(outputFileName, FileMode.OpenOrCreate, FileAccess.ReadWrite)
@@ -606,10 +605,10 @@ closeLog:
         Dim errorOccurred As Boolean = False
         Dim bytecount As Integer = 0
         Dim lastcycle As Int64 = 0
-        Dim NewData As Byte = 255
+        Dim fillByte As Byte = 255
         ' Progress and DoEvents run only after Count has grown by more than a twelfth of the input
         ' file's length since the last refresh.
-        Dim divi28 As Integer = CInt(inputStream.Length \ 12)
+        Dim progressStep As Integer = CInt(inputStream.Length \ 12)
 
         ' ReadLine returns Nothing at end of file, which equals vbNullString. An empty line also
         ' ends the loop.
@@ -621,7 +620,7 @@ closeLog:
                 ' A non-hex character fails the line as a bad checksum does.
                 Dim val As Byte
                 If Not Byte.TryParse(str, Globalization.NumberStyles.AllowHexSpecifier, Nothing, val) Then errorOccurred = True
-                bytes.SetValue(val, CInt(i \ 2))
+                bytes.SetValue(val, i \ 2)
             Next
             ' A bad line checksum stops the conversion, and the function returns False with
             ' whatever was already written left in the output file.
@@ -641,9 +640,9 @@ closeLog:
                 ' Any gap between the bytes written so far and this record's address is filled
                 ' with 0xFF. If the address is below Count, nothing is filled and the data follows
                 ' straight on.
-                numread = (HighByteAddress << 16) + (CInt(bytes(1)) << 8) + bytes(2)
-                Do While numread > Count
-                    outputStream.WriteByte(NewData)
+                recordAddress = (HighByteAddress << 16) + (CInt(bytes(1)) << 8) + bytes(2)
+                Do While recordAddress > Count
+                    outputStream.WriteByte(fillByte)
                     Count += 1
                 Loop
                 ' Skips the four header bytes and the trailing checksum byte.
@@ -657,7 +656,7 @@ closeLog:
                     Count += 1
                 Next
             End If
-            If lastcycle + divi28 < Count Then
+            If lastcycle + progressStep < Count Then
                 ProgressDisplay.SetProgress(CInt(inputStream.Position))
                 System.Windows.Forms.Application.DoEvents()
                 lastcycle = Count
@@ -706,11 +705,11 @@ closeLog:
     Private Function VersionConflict() As Boolean
         ' A leading V shifts where the number is read. An empty name, or non-digits where the
         ' number is expected, throws.
-        Dim rem1 As Integer = Convert.ToInt32(If(SendFileName.ToUpper()(0) = "V"c, SubStr(SendFileName, 1, 2), SubStr(SendFileName, 0, 3)))
-        Dim rem2 As Integer = Convert.ToInt32(If(VersionOld.ToUpper()(0) = "V"c, SubStr(VersionOld, 1, 2), SubStr(VersionOld, 0, 3)))
+        Dim newVersion As Integer = Convert.ToInt32(If(SendFileName.ToUpper()(0) = "V"c, SubStr(SendFileName, 1, 2), SubStr(SendFileName, 0, 3)))
+        Dim oldVersion As Integer = Convert.ToInt32(If(VersionOld.ToUpper()(0) = "V"c, SubStr(VersionOld, 1, 2), SubStr(VersionOld, 0, 3)))
         ' The minor parts are compared as strings, so "9" sorts after "10" unless both have the
         ' same width. They count only when the main versions are equal.
-        If ((rem1 = rem2) And (SubStr(SendFileName, 5, 2) = SubStr(VersionOld, 5, 2))) Then
+        If ((newVersion = oldVersion) And (SubStr(SendFileName, 5, 2) = SubStr(VersionOld, 5, 2))) Then
             ' True (stop the upgrade) is returned only when the user declines. Yes proceeds.
             If MsgBox(My.Resources.Strings.UpgradeToSameVersionConfirmation, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, My.Resources.Strings.DeviceSoftwareUpgrade) = MsgBoxResult.No Then
                 VersionConflict = True
@@ -719,7 +718,7 @@ closeLog:
             Return False
         End If
 
-        If ((rem1 < rem2) Or ((rem1 = rem2) And (SubStr(SendFileName, 5, 2) < SubStr(VersionOld, 5, 2)))) Then
+        If ((newVersion < oldVersion) Or ((newVersion = oldVersion) And (SubStr(SendFileName, 5, 2) < SubStr(VersionOld, 5, 2)))) Then
             If MsgBox(My.Resources.Strings.UpgradeToOlderVersionConfirmation, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, My.Resources.Strings.DeviceSoftwareUpgrade) = MsgBoxResult.No Then
                 VersionConflict = True
                 Exit Function
@@ -808,8 +807,6 @@ closeLog:
             functionReturnValue = ofile.FileName
             MBUtils.Options.Paths.SoftwarePath = IO.Path.GetDirectoryName(ofile.FileName)
 
-            '.......................................................... SECTION E
-
         End If
 
         ofile.Dispose()
@@ -832,8 +829,6 @@ closeLog:
 
         End If
 
-        '.......................................................... SECTION F
-
         ofile.Dispose()
         ofile = Nothing
         Return functionReturnValue
@@ -852,8 +847,6 @@ closeLog:
             functionReturnValue = ofile.FileName
             MBUtils.Options.Paths.SoundsPath = IO.Path.GetDirectoryName(ofile.FileName)
         End If
-
-        '.........................................................................SECTION G
 
         ofile.Dispose()
         ofile = Nothing

@@ -82,7 +82,7 @@ Partial Friend Class FrmTerminal
 
     Public Sub TransmitTextFileClicked(eventSender As Object, eventArgs As EventArgs) Handles MnuSendText.Click
         Dim CurrentBufferSize As Short
-        Dim Length As Integer
+        Dim progressStep As Integer
         Dim CurrentProgressPercents As Integer
         Dim CurrentByteCount As Integer
         Dim CurrentPosition As Integer
@@ -119,7 +119,7 @@ Partial Friend Class FrmTerminal
                     MBDirView.Instance.ShowDialog()
                     If Not embOff Then
                         If DirRet <> 2 Then
-                            Call SendCommand(Commands.EMBOSSING_ON, 0, False, True)
+                            SendCommand(Commands.EMBOSSING_ON, 0, False, True)
                         Else
                             If MBNewVersion Then
                                 SendCommand(Commands.EMBOSSING_OFF, 0, False, True)
@@ -189,7 +189,7 @@ Partial Friend Class FrmTerminal
             Exit Sub
         End If
 
-        Length = 5000
+        progressStep = 5000
         SendFileName = SendFileName.SubStr(0, 7)
         If TestVer > 0 Then
             BootIgnored = True
@@ -237,7 +237,7 @@ Partial Friend Class FrmTerminal
                 fileBeingSent = HexTempFile
                 If BootLoad Then
                     ' Boot software goes out in 14-byte chunks, with progress every 100 bytes.
-                    Length = 100
+                    progressStep = 100
                     CurrentBufferSize = 14
                 Else
                     CurrentBufferSize = If(BufferSize = 0, 512, BufferSize)
@@ -259,7 +259,7 @@ Partial Friend Class FrmTerminal
         ' sound libraries.
         Dim eraseCount As Integer = CInt(startadd)
         Dim eraseProgress As Boolean = False
-        Dim progressFileNameLabelVisible As Integer = 1
+        Dim progressValue As Integer = 1
 
         If mimicOn Then
             progressLabelText = My.Resources.Strings.SendFileToMimic
@@ -275,7 +275,7 @@ Partial Friend Class FrmTerminal
             eraseCount = CurrentByteCount
         End If
 
-        ProgressDisplay.Display(progressLabelText, progressFileNameLabelText, SelectedFileName, eraseStatusText, eraseCount, Me, eraseProgress, True, progressFileNameLabelVisible)
+        ProgressDisplay.Display(progressLabelText, progressFileNameLabelText, SelectedFileName, eraseStatusText, eraseCount, Me, eraseProgress, True, progressValue)
         DoProcessShow = True
         If ValidPort Then AxMSCom.DtrEnable = False : AxMSCom.DtrEnable = True
         If VZ80 Then SendCommand(Commands.BEGIN_FILE_TRANSFER & " " & VZ80File, 1000, False, True) : VZ80 = False
@@ -345,9 +345,9 @@ Partial Friend Class FrmTerminal
                 ReDim outbuf(CurrentBufferSize - 1)
             End If
 
-            ' Progress is pushed only once Length bytes (5000, or 100 for boot software) have gone
+            ' Progress is pushed only once progressStep bytes (5000, or 100 for boot software) have gone
             ' since the last update.
-            If CurrentPosition - SentCharactersCount < Length Then
+            If CurrentPosition - SentCharactersCount < progressStep Then
             Else
                 ProgressDisplay.SetProgress(CurrentPosition)
                 SentCharactersCount = CurrentPosition
@@ -746,7 +746,7 @@ ErrHandler:
         Else
             ' In this mode each byte is typed into the active window through SendKeys instead of
             ' being shown. While KorCount is positive, whole chunks are skipped.
-            If ValidLanguage = 24 And TestVer = 1 Then
+            If ValidLanguage = Constants.KoreanLanguage And TestVer = 1 Then
                 If KorCount > 0 Then
                     KorCount -= 1
                 Else
@@ -777,8 +777,8 @@ ErrHandler:
                 End If
             Else
                 ' DataReceived runs on a worker thread, so display goes through Invoke onto the UI
-                ' thread. ShowData_1 must be assigned before any data arrives.
-                Invoke(ShowData_1, New Object() {s})
+                ' thread. ShowDataHandler must be assigned before any data arrives.
+                Invoke(ShowDataHandler, New Object() {s})
             End If
         End If
     End Sub

@@ -29,7 +29,7 @@ Partial Friend Class FrmTerminal
 
         With eventArgs
             ' Matches on the button Name, so a renamed button silently does nothing.
-            Select Case CStr(.Button.Name)
+            Select Case .Button.Name
                 Case "OpenLogFile"
                     ReceiveFileClicked(MnuReceiveFile, New System.EventArgs())
                 Case "buttonDisplayFile"
@@ -155,13 +155,13 @@ Partial Friend Class FrmTerminal
         Dim bytesToSend As Byte()
         ' checkIgn is set around the F1/F2 sends in KeyUp so their raw codes skip screen-string
         ' translation.
-        If (checkIgn = False And (Me.AltCode = 0 Or ValidLanguage = 14)) Then
+        If (checkIgn = False And (Me.AltCode = 0 Or ValidLanguage = Constants.GreekLanguage)) Then
             toSend = ScanScreenString(toSend, CurrentEncoding)
         End If
 
         ' With language 17 in chat, a typed 241 goes out as 240; only F1 sets polSpecial first, so
         ' that key alone keeps 241.
-        If Asc(toSend) = 241 And ValidLanguage = 17 And realChat = True And polSpecial = False Then
+        If Asc(toSend) = 241 And ValidLanguage = Constants.PolishLanguage And realChat = True And polSpecial = False Then
             toSend = Chr(240)
         End If
 
@@ -237,7 +237,7 @@ Partial Friend Class FrmTerminal
 
         ' While sending or in Korean test mode the menus are left as they are and the screen is
         ' only marked unsaved.
-        If StartSending Or (ValidLanguage = 24 And TestVer = 1) Then  'Kor
+        If StartSending Or (ValidLanguage = Constants.KoreanLanguage And TestVer = 1) Then  'Kor
             ScreenSaved = False
             Exit Sub
         End If
@@ -261,25 +261,24 @@ Partial Friend Class FrmTerminal
 
 
     Private Sub TxtTerm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtTerm.KeyDown
-        Dim KeyCode As Keys = e.KeyCode
 
 
         ' Arrow keys and key value 1 are swallowed so the caret cannot leave the end of the text.
-        If e.KeyValue = 1 Or e.KeyValue = 37 Or e.KeyValue = 39 Or e.KeyValue = 38 Or e.KeyValue = 40 Then e.Handled = True
-        If e.KeyValue = 8 Then
+        If e.KeyValue = 1 Or e.KeyValue = Keys.Left Or e.KeyValue = Keys.Right Or e.KeyValue = Keys.Up Or e.KeyValue = Keys.Down Then e.Handled = True
+        If e.KeyValue = Keys.Back Then
             If Connected > 0 Or mimicOn = True Then e.Handled = True
         End If
 
         ' Runs after the check above, so backspace passes through again when the text does not end
         ' in a space or line break, with the caret moved to the end first.
-        If e.KeyValue = 8 And Not TxtTerm.Text.EndsWith(" ") And Not TxtTerm.Text.EndsWith(vbCrLf) And _
+        If e.KeyValue = Keys.Back And Not TxtTerm.Text.EndsWith(" ") And Not TxtTerm.Text.EndsWith(vbCrLf) And _
                         Not TxtTerm.Text.EndsWith(vbLf) Then
             TxtTerm.SelectionStart = TxtTerm.Text.Length
             e.Handled = False
         End If
 
         ' In chat without Bluetooth support Enter never reaches the text box.
-        If e.KeyValue = 13 And realChat And isBluetoothSupported = False Then 'Cr
+        If e.KeyValue = Keys.Return And realChat And isBluetoothSupported = False Then 'Cr
             e.Handled = True
         End If
 
@@ -311,7 +310,7 @@ Partial Friend Class FrmTerminal
 
                     ' In Korean chat mode Timer2 blocks further sends until its next tick disables
                     ' it.
-                    If ValidLanguage = 24 And MnuChatMode.Checked = True Then
+                    If ValidLanguage = Constants.KoreanLanguage And MnuChatMode.Checked = True Then
                         KorCount = KorCount + 1
                         Timer2.Enabled = True
                         AlreadySend = True
@@ -339,8 +338,8 @@ Partial Friend Class FrmTerminal
         Dim KeyCode As Keys = e.KeyCode
         ' KeyData above the low 16 bits holds the Shift, Control and Alt flags, so zero means no
         ' modifier was held.
-        Dim Temp As Short = CShort(e.KeyData \ &H10000)
-        If (KeyCode = Keys.End Or e.KeyValue = 112 Or e.KeyValue = 113) And (Temp = 0) Then
+        Dim modifierFlags As Short = CShort(e.KeyData \ &H10000)
+        If (KeyCode = Keys.End Or e.KeyValue = Keys.F1 Or e.KeyValue = Keys.F2) And (modifierFlags = 0) Then
             If (Connected > 0) And (mimicOn = False) Then
                 If KeyCode = Keys.End Then
                     SendChar("}")
@@ -349,23 +348,23 @@ Partial Friend Class FrmTerminal
                     End If
                 ElseIf realChat Then
                     checkIgn = True
-                    ' 112 and 113 are F1 and F2; language 26 wraps the code in StartCmd and EndCmd
-                    ' as a command, 20 uses 134/135 and the rest 241/242.
-                    If e.KeyValue = 112 Then 'H
-                        If ValidLanguage = 26 Then
+                    ' For F1 and F2, language 26 wraps the code in StartCmd and EndCmd as a command,
+                    ' 20 uses 134/135 and the rest 241/242.
+                    If e.KeyValue = Keys.F1 Then 'H
+                        If ValidLanguage = Constants.SriLankaLanguage Then
                             SendCommand(StartCmd & Chr(241) & EndCmd, 0, False, False)
-                        ElseIf ValidLanguage = 20 Then
+                        ElseIf ValidLanguage = Constants.CzechLanguage Then
                             SendChar(Chr(134))
-                        ElseIf ValidLanguage = 17 Then
+                        ElseIf ValidLanguage = Constants.PolishLanguage Then
                             polSpecial = True
                             SendChar(Chr(241))
                         Else
                             SendChar(Chr(241))
                         End If
                     Else
-                        If ValidLanguage = 26 Then
+                        If ValidLanguage = Constants.SriLankaLanguage Then
                             SendCommand(StartCmd & Chr(242) & EndCmd, 0, False, False)
-                        ElseIf ValidLanguage = 20 Then
+                        ElseIf ValidLanguage = Constants.CzechLanguage Then
                             SendChar(Chr(135))
                         Else
                             SendChar(Chr(242))
@@ -376,17 +375,17 @@ Partial Friend Class FrmTerminal
             End If
         Else
             'Kor
-            If (ValidLanguage = 24 And TestVer = 1 And Timer2.Enabled = False) Then
+            If (ValidLanguage = Constants.KoreanLanguage And TestVer = 1 And Timer2.Enabled = False) Then
                 If AlreadySend = False Then
-                    If e.KeyValue = 221 Then
+                    If e.KeyValue = Keys.OemCloseBrackets Then
                         SendChar("}")
                         KorCount = KorCount + 1
-                    ElseIf Not (e.KeyValue = 229 Or e.KeyValue = &H15 Or e.KeyValue = &H10) Then
+                    ElseIf Not (e.KeyValue = Keys.ProcessKey Or e.KeyValue = Keys.HangulMode Or e.KeyValue = Keys.ShiftKey) Then
                         ' Unshifted letters go out lower case, e.g. 65 ("A") plus 32 gives 97
                         ' ("a").
-                        If e.KeyValue >= 65 And e.KeyValue <= 90 And e.Shift = False Then
+                        If e.KeyValue >= Keys.A And e.KeyValue <= Keys.Z And e.Shift = False Then
                             SendChar(Chr(e.KeyValue + 32))
-                        ElseIf e.KeyValue = 190 Then
+                        ElseIf e.KeyValue = Keys.OemPeriod Then
                             SendChar(".")
                         Else
                             SendChar(Chr(e.KeyValue))
@@ -431,14 +430,12 @@ Partial Friend Class FrmTerminal
 
     Private Function GetDefaultCaption() As String
 
-        Dim str As String
-        str = System.String.Format(My.Resources.Strings.MBComm, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
-        Return str
+        Return System.String.Format(My.Resources.Strings.MBComm, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
 
 
     End Function
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSelectFont.Click
+    Private Sub MenuSelectFont_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSelectFont.Click
         Dim fontDlg As New System.Windows.Forms.FontDialog
         fontDlg.Font = TxtTerm.Font
         If fontDlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -446,10 +443,8 @@ Partial Friend Class FrmTerminal
             'need to convert to invariant string
             ' saving simple list of comma separated values
             Dim converter As TypeConverter = TypeDescriptor.GetConverter(fontDlg.Font.GetType)
-            Dim FontStr As String
             ' The invariant form keeps the saved string readable under any culture.
-            FontStr = converter.ConvertToInvariantString(fontDlg.Font)
-            MBUtils.Options.TerminalFont = FontStr
+            MBUtils.Options.TerminalFont = converter.ConvertToInvariantString(fontDlg.Font)
         End If
         fontDlg.Dispose()
     End Sub
@@ -462,16 +457,11 @@ Partial Friend Class FrmTerminal
         TxtTerm.Font = New Drawing.Font(menu.Text, TxtTerm.Font.Size, FontStyle.Regular)
         ' saving simple list of comma separated values
         Dim converter As TypeConverter = TypeDescriptor.GetConverter(TxtTerm.Font.GetType)
-        Dim FontStr As String
-        FontStr = converter.ConvertToInvariantString(TxtTerm.Font)
-        MBUtils.Options.TerminalFont = FontStr
+        MBUtils.Options.TerminalFont = converter.ConvertToInvariantString(TxtTerm.Font)
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        Dim message As Integer
-
-        message = CInt(m.Msg)
-        If message = mbEmulatorMessage Then
+        If m.Msg = mbEmulatorMessage Then
 
             Dim ba_incomming_data(1) As Byte
 
@@ -550,7 +540,6 @@ Partial Friend Class FrmTerminal
 			MnuMBDisconnect_Click(sender, e, True)
 		End If
 		isMBInternetDisconect_FromSrv_Called = False
-		Return
 
 	End Sub
 
@@ -562,7 +551,7 @@ Partial Friend Class FrmTerminal
 		isConnectedNetworkMB = False
 
 	End Sub
-	Private Sub SetText0Width()
+	Private Sub ArrangeStatusLabels()
 		Frame0(0).Visible = False
 		CaltelioStatusLabel.Visible = False
 		Frame0(1).Visible = False

@@ -590,15 +590,15 @@ Partial Friend Class FrmTerminal
         Dim ret As Integer
         mbEmulatorMessage = NativeMethods.RegisterWindowMessage("MB-Comm Network Adapter")
 
-        ShowData_1 = AddressOf ShowData
+        ShowDataHandler = AddressOf ShowData
         AxMSCom = New MBSerialPort()
         For Each tbrButton As ToolBarButton In MainToolbar.Buttons
             tbrButton.Enabled = False
         Next tbrButton
         InterfaceLanguage = NativeMethods.GetThreadLocale()
-        ' Masks the thread locale down to the bits selected by HWND_BROADCAST; a saved option
+        ' Masks the thread locale down to its language id (the low word); a saved option
         ' above zero then overrides it, while zero means none was saved.
-        InterfaceLanguage = InterfaceLanguage And HWND_BROADCAST
+        InterfaceLanguage = InterfaceLanguage And LANGID_MASK
         Dim langoption = MBUtils.Options.InterfaceLanguage
         If langoption > 0 Then InterfaceLanguage = langoption
 
@@ -631,7 +631,7 @@ Partial Friend Class FrmTerminal
         ' When no menu item matched, falls back to 1033, but no item gets checked and the UI
         ' culture is not set.
         If selectedLanguage = False Then
-            InterfaceLanguage = 1033
+            InterfaceLanguage = Constants.LanguageCodeEnglish
         End If
 
         With TxtTerm

@@ -28,7 +28,7 @@ Partial Friend Class FrmTerminal
 		End If
 		MyBase.Dispose(Disposing)
 	End Sub
-	Private ShowData_1 As ShowDataDelegate
+	Private ShowDataHandler As ShowDataDelegate
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
 	Public ToolTip1 As System.Windows.Forms.ToolTip
@@ -100,7 +100,7 @@ Partial Friend Class FrmTerminal
 	Private Shared m_vb6FormDefInstance As FrmTerminal
 	Private Shared m_InitializingDefInstance As Boolean
 	Private Const WM_FONTCHANGE As Integer = &H1D
-	Private Const HWND_BROADCAST As Integer = &HFFFF
+	Private Const LANGID_MASK As Integer = &HFFFF
 	Friend SentCharactersCount As Integer
 	Private OldEcho As Boolean
 	Friend DoProcessShow As Boolean
