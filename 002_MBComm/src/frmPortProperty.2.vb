@@ -53,13 +53,13 @@ Public Class frmPortProperty
     iFlow = frmTerminal.DefInstance.AxMSCom.Handshake
     ' A handshake value outside 0 to 3 leaves every flow button unchecked.
     Select Case iFlow
-      Case 0 ''HShakeNone
+      Case Handshake.None
         optFlow2.Checked = True
-      Case 1 ''HShakeXonXoff
+      Case Handshake.XOnXOff
         optFlow1.Checked = True
-      Case 2 ''HShakeRTS
+      Case Handshake.RequestToSend
         optFlow0.Checked = True
-      Case 3 ''HShakeRTSXonXoff
+      Case Handshake.RequestToSendXOnXOff
         optFlow3.Checked = True
     End Select
     ' Cancel keeps the stored option, since only Button1 writes it back.
@@ -69,19 +69,19 @@ Public Class frmPortProperty
 
 #Region "Control Events"
 	Private Sub optFlow0_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow0.Click
-		iFlow = 2
+		iFlow = Handshake.RequestToSend
 	End Sub
 
 	Private Sub optFlow1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow1.Click
-		iFlow = 1
+		iFlow = Handshake.XOnXOff
 	End Sub
 
 	Private Sub optFlow2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow2.Click
-		iFlow = 0
+		iFlow = Handshake.None
 	End Sub
 
 	Private Sub optFlow3_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFlow3.Click
-		iFlow = 3
+		iFlow = Handshake.RequestToSendXOnXOff
 	End Sub
 
 	''' <summary>

@@ -60,7 +60,7 @@ Friend Partial Class frmTerminal
         Me.MenuTools = New System.Windows.Forms.MenuItem
         Me.MenuLanguage = New System.Windows.Forms.MenuItem
         Me.MenuItemFonts = New System.Windows.Forms.MenuItem
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem
+        Me.MenuSelectFont = New System.Windows.Forms.MenuItem
         Me.mnuHelp = New System.Windows.Forms.MenuItem
         Me.mnuHelpAbout = New System.Windows.Forms.MenuItem
         Me.mnuHelpTopics = New System.Windows.Forms.MenuItem
@@ -444,13 +444,13 @@ Friend Partial Class frmTerminal
         'MenuItemFonts
         '
         Me.MenuItemFonts.Index = 1
-        Me.MenuItemFonts.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItem4})
+        Me.MenuItemFonts.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuSelectFont})
         Me.MenuItemFonts.Text = "Fonts"
         '
-        'MenuItem4
+        'MenuSelectFont
         '
-        Me.MenuItem4.Index = 0
-        Me.MenuItem4.Text = "Select..."
+        Me.MenuSelectFont.Index = 0
+        Me.MenuSelectFont.Text = "Select..."
         '
         'mnuHelp
         '

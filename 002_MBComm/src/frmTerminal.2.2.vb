@@ -8,12 +8,12 @@ Partial Friend Class frmTerminal
     Private Sub frmTerminal_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         Dim i As Integer
-        Dim VarClsid As RECT
+        Dim fullRect As RECT
         Dim tbb As ToolBarButton
         Dim Index As Short
         Dim m As MenuItem
         mbEmulatorMessage = RegisterWindowMessage("Caltelio Brailler Emulator")
-        ShowData_1 = AddressOf ShowData
+        ShowDataHandler = AddressOf ShowData
         AxMSCom = New MBSerialPort
         AxMSCom.RtsEnable = True
         AxMSCom.DtrEnable = True
@@ -22,7 +22,7 @@ Partial Friend Class frmTerminal
         Next tbb
 
         InterfaceLanguage = GetThreadLocale()
-        InterfaceLanguage = InterfaceLanguage And HWND_BROADCAST
+        InterfaceLanguage = InterfaceLanguage And LANGID_MASK
         'if options is not set get the local language
         CurrentEncoding = System.Text.Encoding.GetEncoding(InputLanguage.CurrentInputLanguage.Culture.TextInfo.ANSICodePage)
         AxMSCom.Encoding = CurrentEncoding
@@ -78,9 +78,9 @@ Partial Friend Class frmTerminal
         DefInstance.SetBounds(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(Screen.PrimaryScreen.Bounds.Width) - VB6.PixelsToTwipsX(Me.Width)) / 2), VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Height)) / 2), 0, 0, System.Windows.Forms.BoundsSpecified.X Or System.Windows.Forms.BoundsSpecified.Y)
         ' The terminal fills the space between toolbar and status bar. A client height of 600 with
         ' a 40 pixel toolbar and a 22 pixel status bar leaves 538.
-        txtTerm.SetBounds(0, tbrToolbar.Height, CInt(DefInstance.ClientRectangle.Width), CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(CDbl(DefInstance.ClientRectangle.Height)) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
+        txtTerm.SetBounds(0, tbrToolbar.Height, DefInstance.ClientRectangle.Width, CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(CDbl(DefInstance.ClientRectangle.Height)) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
 
-        i = SendMessage(txtTerm.Handle.ToInt32, &HB2, 0, VarClsid)
+        i = SendMessage(txtTerm.Handle.ToInt32, EM_GETRECT, 0, fullRect)
         imgNotConnected(CShort(0)).BringToFront()
         imgNotConnected(CShort(1)).BringToFront()
 
@@ -201,7 +201,6 @@ Partial Friend Class frmTerminal
     End Sub
 
 
-    'UPGRADE_WARNING: Event frmTerminal.KeyUp may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Private Sub frmTerminal_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
 
         Dim KeyDirection As Short
@@ -229,37 +228,37 @@ Partial Friend Class frmTerminal
                     AltCode = NewCode
                 End If
             Else 'Num Pad keys with NumLock turned off
-                Dim rtn As Short
+                Dim digit As Short
                 Dim ValidKeyCode As Boolean = True
                 ' With NumLock off the keypad reports navigation keys, and each maps to the digit
                 ' printed on it (End=1, Down=2, Clear=5, PageUp=9). The same key codes from the
                 ' separate navigation block also count as digits while Alt is held.
                 Select Case KeyCode
                     Case Keys.Insert
-                        rtn = 0
+                        digit = 0
                     Case Keys.[End]
-                        rtn = 1
+                        digit = 1
                     Case Keys.Down
-                        rtn = 2
+                        digit = 2
                     Case Keys.PageDown
-                        rtn = 3
+                        digit = 3
                     Case Keys.Left
-                        rtn = 4
+                        digit = 4
                     Case Keys.Clear
-                        rtn = 5
+                        digit = 5
                     Case Keys.Right
-                        rtn = 6
+                        digit = 6
                     Case Keys.Home
-                        rtn = 7
+                        digit = 7
                     Case Keys.Up
-                        rtn = 8
+                        digit = 8
                     Case Keys.PageUp
-                        rtn = 9
+                        digit = 9
                     Case Else
                         ValidKeyCode = False
                 End Select
                 If ValidKeyCode Then
-                    NewCode = (AltCode * 10) + rtn
+                    NewCode = (AltCode * 10) + digit
                     If NewCode >= 256 Then
                         NewCode = NewCode Mod 256
                     End If
@@ -296,7 +295,7 @@ Partial Friend Class frmTerminal
             ElseIf ret = MsgBoxResult.Yes Then
                 ' A save that does not return OK also keeps the form open, so unsaved text is not
                 ' lost.
-                If SaveScreen() <> SaveScreenRsult.OK Then
+                If SaveScreen() <> SaveScreenResult.OK Then
                     ProClosed = False
                     eventArgs.Cancel = True
                     Exit Sub
@@ -336,7 +335,6 @@ Partial Friend Class frmTerminal
         init_mbterminal(False)
 
         ProClosed = False
-        'UPGRADE_WARNING: Couldn't resolve default property of object eventArgs.Cancel. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         eventArgs.Cancel = Cancel
     End Sub
     Private Sub frmTerminal_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
@@ -347,7 +345,7 @@ Partial Friend Class frmTerminal
 
         'don't do this when minimized or during frmTerminal_load)
         If (VB6.PixelsToTwipsX(viewRect.Width) > 0) And (VB6.PixelsToTwipsY(DefInstance.ClientRectangle.Height) > 0) Then
-            Me.txtTerm.SetBounds(0, tbrToolbar.Height, CInt(DefInstance.ClientRectangle.Width), CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(CDbl(DefInstance.ClientRectangle.Height)) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
+            Me.txtTerm.SetBounds(0, tbrToolbar.Height, DefInstance.ClientRectangle.Width, CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(CDbl(DefInstance.ClientRectangle.Height)) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
             ret = SendMessage(txtTerm.Handle.ToInt32, EM_GETRECT, 0, fullRect)
         End If
 
@@ -362,7 +360,6 @@ Partial Friend Class frmTerminal
         Frame1(CShort(1)).Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Text0.Left) - VB6.PixelsToTwipsX(Frame1(CShort(1)).Width) * 1.2)
         Text1.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Frame1(CShort(1)).Left) - VB6.PixelsToTwipsX(Text1.Width))
     End Sub
-    'UPGRADE_WARNING: Event imgConnected.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Private Sub imgConnected_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles imgConnected.Click
         Dim Index As Short = imgConnected.GetIndex(eventSender)
         ' Ignored while StartSending is set, for example during the browse in
@@ -384,7 +381,6 @@ Partial Friend Class frmTerminal
         End If
     End Sub
 
-    'UPGRADE_WARNING: Event imgNotConnected.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Private Sub imgNotConnected_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles imgNotConnected.Click
         Dim Index As Short = imgNotConnected.GetIndex(eventSender)
         If StartSending = True Then
@@ -552,17 +548,15 @@ Partial Friend Class frmTerminal
         End If
 
     End Sub
-    'UPGRADE_WARNING: Event mnuClearScreen.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Public Sub mnuClearScreen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuClearScreen.Click
         Dim EnterChar As String
 
         If ScreenSaved = False Then
             ret = MsgBox(LoadString(HS_SAVE_BEFORE_CLEAR), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, LoadString(HS_CLEAR_SCR))
-            ' MsgBox returns 6 for Yes and 2 for Cancel.
-            If ret = 6 Then
+            If ret = MsgBoxResult.Yes Then
                 mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())
                 If ScreenSaved = False Then Exit Sub
-            ElseIf ret = 2 Then
+            ElseIf ret = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
         End If
@@ -602,17 +596,12 @@ Partial Friend Class frmTerminal
 
             txtTerm.ReadOnly = True
             mnuDisplayFile.Enabled = True
-            'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             tbrToolbar.Buttons.Item("buttonDisplayFile").Enabled = True
         End If
     End Sub
-    'UPGRADE_WARNING: Event mnuDisplayFile.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Public Sub mnuDisplayFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuDisplayFile.Click
-        'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         tbrToolbar.Buttons.Item("buttonDisplayFile").Enabled = False
-        'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         tbrToolbar.Buttons.Item("OpenLogFile").Enabled = False
-        'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         tbrToolbar.Buttons.Item("TransmitTextFile").Enabled = False
         mnuDisplayFile.Enabled = False
         mnuReceiveFile.Enabled = False
@@ -623,7 +612,6 @@ Partial Friend Class frmTerminal
         ' Remembers whether Save and Clear were enabled, so they are restored only if they were.
         Dim ScreenEnabled As Boolean 'screen is already enabled and may be enabled again
         If mnuClearScreen.Enabled = True Then
-            'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             tbrToolbar.Buttons.Item("SaveFile").Enabled = False
             mnuClearScreen.Enabled = False
             mnuSaveScreen.Enabled = False
@@ -643,9 +631,7 @@ Partial Friend Class frmTerminal
             Timer4.Enabled = True
 
         Else
-            'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons(EmbossFile).Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             tbrToolbar.Buttons.Item("EmbossFile").Enabled = False
-            'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons(Directory).Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             tbrToolbar.Buttons.Item("Directory").Enabled = False
             mnuEmbossFile.Enabled = False
             mnuMBMemory.Enabled = False
@@ -693,18 +679,13 @@ Partial Friend Class frmTerminal
                 Else
                     mnuMimicConnect.Enabled = True
                 End If
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons.Item("EmbossFile").Enabled = True
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons.Item("Directory").Enabled = True
 
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons.Item("buttonDisplayFile").Enabled = True
 
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons.Item("OpenLogFile").Enabled = True
 
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons.Item("TransmitTextFile").Enabled = True
 
                 mnuDisplayFile.Enabled = True
@@ -715,7 +696,6 @@ Partial Friend Class frmTerminal
                 mnuHelpAbout.Enabled = True
                 mnuMBDisconnect.Enabled = True
                 If ScreenEnabled = True Then
-                    'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons().Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     tbrToolbar.Buttons.Item("SaveFile").Enabled = True
                     mnuClearScreen.Enabled = True
                     mnuSaveScreen.Enabled = True

@@ -12,23 +12,21 @@ Partial Friend Class frmTerminal
 	''' </summary>
 	Private Sub WaitForAllDataSentOrCancel()
 		
-		Dim WaitForAllDataSentOrCancel_TempLong As Integer
-		Dim ALLDATARECEIVED As Boolean
+		Dim allSent As Boolean
 		' DoEvents on each pass keeps the cancel dialog responsive, so CancelSend can become True
 		' while this loop is waiting. If ValidPort is False, the loop ends after a single pass.
 		Do 
-			ALLDATARECEIVED = True
+			allSent = True
 			
 			System.Windows.Forms.Application.DoEvents()
 			If ValidPort = True Then
 				If MBPort <> "s1" Then
-					WaitForAllDataSentOrCancel_TempLong = AxMSCom.BytesToWrite
-					ALLDATARECEIVED = ALLDATARECEIVED And (WaitForAllDataSentOrCancel_TempLong = 0) And AxMSCom.DsrHolding
+					allSent = allSent And (AxMSCom.BytesToWrite = 0) And AxMSCom.DsrHolding
 				Else
-					ALLDATARECEIVED = ALLDATARECEIVED And (AxMSCom.BytesToWrite = 0) And AxMSCom.CtsHolding
+					allSent = allSent And (AxMSCom.BytesToWrite = 0) And AxMSCom.CtsHolding
 				End If
 			End If
-		Loop Until ALLDATARECEIVED Or (CancelSend = True)
+		Loop Until allSent Or (CancelSend = True)
 	End Sub
 
 	
@@ -184,12 +182,12 @@ Partial Friend Class frmTerminal
         ' Formats Major.Minor.Build with a leading space, for example " 2.1.40", so it can follow
         ' the title string directly.
         Dim VerStr As String = String.Format(" {0}.{1}.{2}", My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
-		Dim Date1, str1 As String
-		Dim a As Short
-        str1 = LoadString(121)
-        str1 = str1 & VerStr & vbCrLf
-        str1 = str1 & LoadString(122)
-        a = MsgBox(str1, MsgBoxStyle.Information)
+		Dim Date1, message As String
+		Dim answer As Short
+        message = LoadString(121)
+        message = message & VerStr & vbCrLf
+        message = message & LoadString(122)
+        answer = MsgBox(message, MsgBoxStyle.Information)
     End Sub
     ''' <summary>
     ''' After the directory dialog, only older firmware with mimic on needs handling. DirRet 0 turns
@@ -220,10 +218,8 @@ Partial Friend Class frmTerminal
     End Sub
 
     Private Function COMSettings() As String
-        Dim LpStr As String
         ' Always reports no parity, 8 data bits and 1 stop bit, for example "115200,n,8,1".
-        LpStr = AxMSCom.BaudRate & ",n,8,1"
-        COMSettings = LpStr
+        COMSettings = AxMSCom.BaudRate & ",n,8,1"
     End Function
     ''' <summary>
     ''' Switches between the two supported rates. Any rate other than 9600 becomes 9600. Nothing
@@ -249,10 +245,10 @@ Partial Friend Class frmTerminal
     ''' Connected and ValidPort.
     ''' </summary>
     Private Function Send_PCON_Command(ByVal port As String) As Boolean
-        Dim StartPos, Val0 As Integer
-        Dim MBType As Boolean
+        Dim StartPos, code As Integer
+        Dim specialMode As Boolean
         StartPos = 0
-        Val0 = 0
+        code = 0
         SendCommand3(StartCmd & "pc " & port & " on" & EndCmd, 2000, 1)
         If ConnectFailure Or Len(TmpStr) < 5 Then
             Baud_try()
@@ -271,16 +267,16 @@ Partial Friend Class frmTerminal
             ' the delimiters stay as they were.
             Do While StartPos < Len(TmpStr)
                 StartPos = StartPos + 1
-                Val0 = Asc(Mid(TmpStr, StartPos, 1))
+                code = Asc(Mid(TmpStr, StartPos, 1))
                 If Mid(TmpStr, StartPos, 2) = "PC" Then
-                    Val0 = Asc(Mid(TmpStr, StartPos + 2, 1))
+                    code = Asc(Mid(TmpStr, StartPos + 2, 1))
                     ' Code 63 is treated the same as 0.
-                    If Val0 = 63 Then
-                        Val0 = 0
+                    If code = 63 Then
+                        code = 0
                     End If
                     ' Codes 0, 17 and 26 use double-brace delimiters. Every other code uses single
                     ' braces, except 47, which switches back to double braces below.
-                    If Val0 = 0 Or Val0 = 17 Or Val0 = 26 Then
+                    If code = 0 Or code = 17 Or code = 26 Then
                         StartCmd = "{{"
                         EndCmd = "}}"
                     Else
@@ -288,41 +284,41 @@ Partial Friend Class frmTerminal
                         EndCmd = "}"
                         ' Codes 32 to 35 and 42 to 45 select the same modes in pairs, and 46/47
                         ' select the boot loader. Only codes above 40 set MB25C.
-                        If Val0 = 32 Or Val0 = 42 Then
-                            MBType = True
+                        If code = 32 Or code = 42 Then
+                            specialMode = True
                             TestVer = 1
                             ConnectionType = MBConnectionType.TestSounds
-                        ElseIf Val0 = 33 Or Val0 = 43 Or Val0 = 46 Or Val0 = 47 Then
-                            MBType = True
-                            If Val0 = 33 Or Val0 = 43 Then
+                        ElseIf code = 33 Or code = 43 Or code = 46 Or code = 47 Then
+                            specialMode = True
+                            If code = 33 Or code = 43 Then
                                 ConnectionType = MBConnectionType.TestSoftware
                             Else
                                 ConnectionType = MBConnectionType.Bload
                             End If
-                            If Val0 = 46 Or Val0 = 47 Then
+                            If code = 46 Or code = 47 Then
                                 BootLoad = True
-                                If Val0 = 47 Then
+                                If code = 47 Then
                                     StartCmd = "{{"
                                     EndCmd = "}}"
                                 End If
                             End If
-                        ElseIf Val0 = 34 Or Val0 = 44 Then
-                            MBType = True
+                        ElseIf code = 34 Or code = 44 Then
+                            specialMode = True
                             ConnectionType = MBConnectionType.ProgramSoftware
-                        ElseIf Val0 = 35 Or Val0 = 45 Then
-                            MBType = True
+                        ElseIf code = 35 Or code = 45 Then
+                            specialMode = True
                             TestVer = 2
                             ConnectionType = MBConnectionType.ProgramSounds
                         End If
-                        MB25C = MBType And Val0 > 40
+                        MB25C = specialMode And code > 40
                     End If
                     ' 17 is stored as 1 and sets TaiwanSpecial.
-                    If Val0 = 17 Then
+                    If code = 17 Then
                         TaiwanSpecial = True
                         DevInfo(4) = 1
                     Else
                         TaiwanSpecial = False
-                        DevInfo(4) = Val0
+                        DevInfo(4) = code
                     End If
                     ' This override comes after the mapping above. With ValidLanguage 17, only a
                     ' code of 10 leaves 1 and anything else gives 0, so a device code of 17 ends
@@ -418,35 +414,35 @@ Partial Friend Class frmTerminal
     ''' firmware generation.
     ''' </summary>
     Private Sub devConnection()
-        Dim Sport, Uport, SB_OnOffAux As String
-        Dim SB_OnOld As Boolean
+        Dim dev1, devstd1, devstd2 As String
+        Dim olddev As Boolean
 
         Connected = 0
-        SB_OnOld = MBNewVersion
+        olddev = MBNewVersion
         If MBNewVersion = True Then
             If Me.AccessibleName = "usb" Then
                 MBPort = "usb"
             End If
             If MBPort = "s1" Then
-                Sport = "s2"
+                dev1 = "s2"
             Else
-                Sport = "s1"
+                dev1 = "s1"
             End If
             ' Emulator mode 1 or 2 fixes the first two probes to one port.
-            If mbEmulatorMode = 1 Then Sport = "s1"
+            If mbEmulatorMode = 1 Then dev1 = "s1"
             If mbEmulatorMode = 1 Then MBPort = "s1"
-            If mbEmulatorMode = 2 Then Sport = "s2"
+            If mbEmulatorMode = 2 Then dev1 = "s2"
             If mbEmulatorMode = 2 Then MBPort = "s2"
-            Uport = "cs"
-            SB_OnOffAux = "ss"
+            devstd1 = "cs"
+            devstd2 = "ss"
         Else
             If MBPort = "cs" Then
-                Sport = "ss"
+                dev1 = "ss"
             Else
-                Sport = "cs"
+                dev1 = "cs"
             End If
-            Uport = "s1"
-            SB_OnOffAux = "s2"
+            devstd1 = "s1"
+            devstd2 = "s2"
         End If
         frmWait.DefInstance.Image1.Visible = True
         frmWait.DefInstance.Label1.Text = LoadString(125)
@@ -460,14 +456,14 @@ Partial Friend Class frmTerminal
         ' that answered.
         If _
             (Not devDetective(MBPort)) AndAlso _
-            (Not devDetective(Sport)) AndAlso _
-            (Not devDetective(Uport)) AndAlso _
-            (Not devDetective(SB_OnOffAux)) _
+            (Not devDetective(dev1)) AndAlso _
+            (Not devDetective(devstd1)) AndAlso _
+            (Not devDetective(devstd2)) _
         Then
             MBOpen = False
             ' Each probe overwrites MBNewVersion, so it is restored when every probe fails. On
             ' success the wait dialog stays open for the caller to close.
-            MBNewVersion = SB_OnOld
+            MBNewVersion = olddev
             frmWait.DefInstance.Close()
             MessageBox.Show(Me, LoadString(126), LoadString(127), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Me.MaximizeBox = False

@@ -97,7 +97,6 @@ Partial Friend Class frmTerminal
             Seek(hLogFile, LOF(hLogFile) + 1) 'Write a Byte at end of File
         End If
 
-        'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons(OpenLogFile).Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         mnuReceiveFile.Enabled = False
         tbrToolbar.Buttons("OpenLogFile").Enabled = False
         tbrToolbar.Buttons("buttonDisplayFile").Enabled = False
@@ -121,14 +120,11 @@ Partial Friend Class frmTerminal
             ret = MsgBox(LoadString(149), MsgBoxStyle.OkOnly, LoadString(172))
         Else
             If BootVersion Then
-                'UPGRADE_WARNING: Couldn't resolve default property of object frmCancelSend.Command1.Visible. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                 frmCancelSend.DefInstance.Command1.Visible = False
                 frmCancelSend.DefInstance.Text = LoadString(173)
             Else
                 frmCancelSend.DefInstance.Text = LoadString(174)
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons(EmbossFile).Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons("EmbossFile").Enabled = False
-                'UPGRADE_WARNING: Couldn't resolve default property of object tbrToolbar.Buttons(Directory).Enabled. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 tbrToolbar.Buttons("Directory").Enabled = False
             End If
             frmCancelSend.DefInstance.ProgressBar1.Maximum = FLength
@@ -158,7 +154,6 @@ Partial Friend Class frmTerminal
         frmCancelSend.DefInstance.Show(Me)
         DoProcessShow = True
 
-        'UPGRADE_WARNING: preview of Timer4 return 'Timer' variable. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="84092B4A-3C36-4015-BFD8-DC2FB495772A"'
         If mimicOn = True Then
             ' Mimic mode gets 30000 ms on Timer4, and other modes get 5000 ms.
             Timer4.Interval = 30000
@@ -179,7 +174,7 @@ Partial Friend Class frmTerminal
         StartTiming()
 
         ' The wait ends on Cancel, on ReceiveFinished, or once Timer4 has been disabled.
-        Do 'UPGRADE_NOTE: preview of Timer4 return 'Timer' variable. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="84092B4A-3C36-4015-BFD8-DC2FB495772A"'
+        Do
 
             System.Windows.Forms.Application.DoEvents()
 
@@ -197,7 +192,6 @@ Partial Friend Class frmTerminal
                     frmCancelSend.DefInstance.ProgressBar1.Value = SCount
                 End If
                 If mimicOn = True And frmCancelSend.DefInstance.Command1.Visible = True Then
-                    'UPGRADE_WARNING: Couldn't resolve default property of object frmCancelSend.Command1.Visible. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'
                     frmCancelSend.DefInstance.Command1.Visible = False
                 End If
             End If
@@ -287,7 +281,7 @@ ReceiveDone:
         End If
     End Sub
 
-    Private Function SaveScreen() As SaveScreenRsult
+    Private Function SaveScreen() As SaveScreenResult
         Dim Temp As String, DlgTitle As String
 
         Dim Filter As String
@@ -296,33 +290,31 @@ ReceiveDone:
         Filter = LoadString(115) & "(*.Txt)|*.Txt"
         DlgTitle = LoadString(150)
         InitPath = Options.Paths.SaveTextPath
-        'UPGRADE_ISSUE: CommonDialog property CommonDialog1.InitDir was not upgraded. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
 
         'save last WorkDir
         Temp = Dialogs.GetSaveFilename(Me, Filter, DlgTitle, InitPath, InitFile)
 
         If Temp Is Nothing Then
             'User Canceled
-            Return SaveScreenRsult.Cancelled
+            Return SaveScreenResult.Cancelled
         End If
 
-        Dim newInitPath As String = IO.Path.GetDirectoryName(Temp)
-        Options.Paths.SaveTextPath = newInitPath
+        Options.Paths.SaveTextPath = IO.Path.GetDirectoryName(Temp)
 
         Try
             ' Saving as PlainText writes only the text and drops formatting. Any exception
             ' here is reported as IOError.
             txtTerm.SaveFile(Temp, RichTextBoxStreamType.PlainText)
         Catch
-            Return SaveScreenRsult.IOError
+            Return SaveScreenResult.IOError
         End Try
 
-        Return SaveScreenRsult.OK
+        Return SaveScreenResult.OK
     End Function
 
     Public Sub mnuSaveScreen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSaveScreen.Click
 
-        If Me.SaveScreen() = SaveScreenRsult.OK Then
+        If Me.SaveScreen() = SaveScreenResult.OK Then
             Me.ScreenSaved = True 'this is here so that when the screen is cleared in PrintTextFile() it can be restored if the Print is canceled
         End If
     End Sub

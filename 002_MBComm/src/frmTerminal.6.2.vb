@@ -19,15 +19,15 @@ Partial Friend Class frmTerminal
 
         Trace.WriteLine("mnuSendText_Click(...)")
 
-        Dim embOnOff As Boolean
+        Dim IsSoundFileBeingSent As Boolean
         ModelUpdate = False
 
         Dim j As Integer
-        Dim cc As Boolean
+        Dim NoFile As Boolean
         Dim TextLine As String
         Dim TextLine2() As Byte
 
-        Dim MsgET As Integer
+        Dim progressStep As Integer
         Dim DoMimic As Boolean
 
         DoMimic = False
@@ -39,10 +39,10 @@ Partial Friend Class frmTerminal
         ' conversion. HandleFileSentOrCancelled deletes it when it exists.
         Dim tempFilename As String = Nothing
 
-        embOnOff = ConnectionType = MBConnectionType.ProgramSounds Or ConnectionType = MBConnectionType.TestSounds
+        IsSoundFileBeingSent = ConnectionType = MBConnectionType.ProgramSounds Or ConnectionType = MBConnectionType.TestSounds
 
         If BootVersion = True Then
-            If embOnOff Then
+            If IsSoundFileBeingSent Then
                 Temp = AskForSoundFile()
             Else
                 Select Case ConnectionType
@@ -154,7 +154,7 @@ Partial Friend Class frmTerminal
         Dim MaxLineLength As Short
 
         If BootVersion = True Then
-            MsgET = 5000
+            progressStep = 5000
             SendFileName = Mid(SendFileName, 1, 7)
 
             If TestVer > 0 Then
@@ -242,7 +242,7 @@ Partial Friend Class frmTerminal
                     hSend = FreeFile()
                     FileOpen((hSend), tempFilename, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
                     If BootLoad = True Then
-                        MsgET = 100
+                        progressStep = 100
                         MaxLineLength = 14
                     Else
                         If BufferSize = 0 Then
@@ -255,7 +255,7 @@ Partial Friend Class frmTerminal
                     flash_wait = 0
                     Trace.WriteLine(String.Format("flash_wait = {0:d} - 7", flash_wait))
 
-                    cc = True
+                    NoFile = True
                 End If
 
             End If
@@ -338,7 +338,7 @@ Partial Friend Class frmTerminal
                 ' The port command is switched off only outside mimic mode.
                 ' HandleFileSentOrCancelled sends "end" under the same condition and then sets the
                 ' port on or off according to Echo.
-                SendCommand2(StartCmd & "" & MBPort & " off" & EndCmd, 0, False)
+                SendCommand2(StartCmd & MBPort & " off" & EndCmd, 0, False)
             End If
         End If
         If VZ80 = True Then
@@ -361,7 +361,7 @@ Partial Friend Class frmTerminal
                     System.Threading.Thread.Sleep(100)
                 End While
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                If cc = True Then
+                If NoFile = True Then
                     HandleFileSentOrCancelled(tempFilename, DoMimic)
                     Exit Sub
                 End If
@@ -391,7 +391,7 @@ Partial Friend Class frmTerminal
             ' ReDim takes an upper bound, so MaxLineLength - 1 gives MaxLineLength bytes, for
             ' example 0 to 127 for 128.
             ReDim TextLine2(MaxLineLength - 1)
-            If embOnOff = True Then
+            If IsSoundFileBeingSent = True Then
                 UploadSoundHeaders(hSend)
                 ' Streaming continues only if the headers left flash_wait at exactly 2.
                 If CancelSend = True Or flash_wait <> 2 Then
@@ -401,7 +401,7 @@ Partial Friend Class frmTerminal
                     Exit Sub
 
                 End If
-                embOnOff = False
+                IsSoundFileBeingSent = False
                 flash_wait = 10
                 Trace.WriteLine(String.Format("flash_wait = {0:d} - 9", flash_wait))
                 frmCancelSend.DefInstance.Label2.Text = LoadString(297)
@@ -421,9 +421,9 @@ Partial Friend Class frmTerminal
                     MaxLineLength = (file_size - j)
                     ReDim TextLine2(MaxLineLength - 1)
                 End If
-                ' Progress refreshes every MsgET bytes: 5000 normally, 100 for the bootloader. The
-                ' bar shows SCount from before the update, so it trails Label3 by one step.
-                If j - SCount >= MsgET Then
+                ' Progress refreshes every progressStep bytes: 5000 normally, 100 for the bootloader.
+                ' The bar shows SCount from before the update, so it trails Label3 by one step.
+                If j - SCount >= progressStep Then
                     frmCancelSend.DefInstance.Label3.Text = Str(j)
                     frmCancelSend.DefInstance.ProgressBar1.Value = SCount
                     SCount = j
@@ -645,9 +645,9 @@ Partial Friend Class frmTerminal
 
         If BootVersion = False Then
             If Echo = True Then
-                SendCommand2(StartCmd & "" & MBPort & " off" & EndCmd, 0, False)
+                SendCommand2(StartCmd & MBPort & " off" & EndCmd, 0, False)
             Else
-                SendCommand2(StartCmd & "" & MBPort & " on" & EndCmd, 0, False)
+                SendCommand2(StartCmd & MBPort & " on" & EndCmd, 0, False)
             End If
         Else
             ' The meaning of flash_wait here depends on TestVer. Only 4 shows LoadString(301) by

@@ -46,7 +46,7 @@ Partial Friend Class frmTerminal
     Public WithEvents imgConnected As Microsoft.VisualBasic.Compatibility.VB6.PictureBoxArray
     Public WithEvents imgNotConnected As Microsoft.VisualBasic.Compatibility.VB6.PictureBoxArray
     Public WithEvents MenuItemFonts As System.Windows.Forms.MenuItem
-    Public WithEvents MenuItem4 As System.Windows.Forms.MenuItem
+    Public WithEvents MenuSelectFont As System.Windows.Forms.MenuItem
 #End Region
 
     Private SCount As Integer
