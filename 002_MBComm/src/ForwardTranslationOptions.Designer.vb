@@ -22,25 +22,25 @@ Partial Class ForwardTranslationOptions
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.ForwardTranslationBox = New System.Windows.Forms.GroupBox()
         Me.ForwardGrade2 = New System.Windows.Forms.RadioButton()
         Me.ForwardTranslationOn = New System.Windows.Forms.RadioButton()
         Me.NoForwardTranslation = New System.Windows.Forms.RadioButton()
         Me.ConfirmButton = New System.Windows.Forms.Button()
         Me.CancellButton = New System.Windows.Forms.Button()
-        Me.GroupBox1.SuspendLayout()
+        Me.ForwardTranslationBox.SuspendLayout()
         Me.SuspendLayout()
         '
-        'GroupBox1
+        'ForwardTranslationBox
         '
-        Me.GroupBox1.Controls.Add(Me.ForwardGrade2)
-        Me.GroupBox1.Controls.Add(Me.ForwardTranslationOn)
-        Me.GroupBox1.Controls.Add(Me.NoForwardTranslation)
-        Me.GroupBox1.Location = New System.Drawing.Point(13, 13)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(422, 91)
-        Me.GroupBox1.TabIndex = 0
-        Me.GroupBox1.TabStop = False
+        Me.ForwardTranslationBox.Controls.Add(Me.ForwardGrade2)
+        Me.ForwardTranslationBox.Controls.Add(Me.ForwardTranslationOn)
+        Me.ForwardTranslationBox.Controls.Add(Me.NoForwardTranslation)
+        Me.ForwardTranslationBox.Location = New System.Drawing.Point(13, 13)
+        Me.ForwardTranslationBox.Name = "GroupBox1"
+        Me.ForwardTranslationBox.Size = New System.Drawing.Size(422, 91)
+        Me.ForwardTranslationBox.TabIndex = 0
+        Me.ForwardTranslationBox.TabStop = False
         '
         'ForwardGrade2
         '
@@ -100,15 +100,15 @@ Partial Class ForwardTranslationOptions
         Me.ClientSize = New System.Drawing.Size(528, 124)
         Me.Controls.Add(Me.CancellButton)
         Me.Controls.Add(Me.ConfirmButton)
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.ForwardTranslationBox)
         Me.Name = "ForwardTranslationOptions"
         Me.Text = "Forward Translation Options"
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.ForwardTranslationBox.ResumeLayout(False)
+        Me.ForwardTranslationBox.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents ForwardTranslationBox As System.Windows.Forms.GroupBox
     Friend WithEvents ForwardGrade2 As System.Windows.Forms.RadioButton
     Friend WithEvents ForwardTranslationOn As System.Windows.Forms.RadioButton
     Friend WithEvents NoForwardTranslation As System.Windows.Forms.RadioButton

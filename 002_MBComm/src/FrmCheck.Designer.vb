@@ -15,10 +15,10 @@ Partial Class FrmCheck
     Private components As System.ComponentModel.IContainer
 
     Public ToolTip1 As System.Windows.Forms.ToolTip
-    Public WithEvents Text1 As System.Windows.Forms.TextBox
+    Public WithEvents AlertText As System.Windows.Forms.TextBox
     Public WithEvents CancellButton As System.Windows.Forms.Button
     Public WithEvents ConfirmButton As System.Windows.Forms.Button
-    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents AlertIcon As System.Windows.Forms.PictureBox
     'Annotazione: la procedura che segue è richiesta per Progettazione Windows Form
     'Può essere modificata in Progettazione Windows Form.
     'Non modificarla mediante l'editor del codice.
@@ -27,30 +27,30 @@ Partial Class FrmCheck
     Me.components = New System.ComponentModel.Container
     Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmCheck))
     Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-    Me.Text1 = New System.Windows.Forms.TextBox
+    Me.AlertText = New System.Windows.Forms.TextBox
     Me.CancellButton = New System.Windows.Forms.Button
     Me.ConfirmButton = New System.Windows.Forms.Button
-    Me.PictureBox1 = New System.Windows.Forms.PictureBox
-    CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
+    Me.AlertIcon = New System.Windows.Forms.PictureBox
+    CType(Me.AlertIcon, System.ComponentModel.ISupportInitialize).BeginInit()
     Me.SuspendLayout()
     '
-    'Text1
+    'AlertText
     '
-    Me.Text1.AcceptsReturn = True
-    Me.Text1.BackColor = System.Drawing.SystemColors.Window
-    Me.Text1.BorderStyle = System.Windows.Forms.BorderStyle.None
-    Me.Text1.Cursor = System.Windows.Forms.Cursors.IBeam
-    Me.Text1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-    Me.Text1.ForeColor = System.Drawing.SystemColors.WindowText
-    Me.Text1.Location = New System.Drawing.Point(100, 26)
-    Me.Text1.MaxLength = 0
-    Me.Text1.Multiline = True
-    Me.Text1.Name = "Text1"
-    Me.Text1.ReadOnly = True
-    Me.Text1.RightToLeft = System.Windows.Forms.RightToLeft.No
-    Me.Text1.Size = New System.Drawing.Size(252, 63)
-    Me.Text1.TabIndex = 0
-    Me.Text1.Text = "Text1"
+    Me.AlertText.AcceptsReturn = True
+    Me.AlertText.BackColor = System.Drawing.SystemColors.Window
+    Me.AlertText.BorderStyle = System.Windows.Forms.BorderStyle.None
+    Me.AlertText.Cursor = System.Windows.Forms.Cursors.IBeam
+    Me.AlertText.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+    Me.AlertText.ForeColor = System.Drawing.SystemColors.WindowText
+    Me.AlertText.Location = New System.Drawing.Point(100, 26)
+    Me.AlertText.MaxLength = 0
+    Me.AlertText.Multiline = True
+    Me.AlertText.Name = "Text1"
+    Me.AlertText.ReadOnly = True
+    Me.AlertText.RightToLeft = System.Windows.Forms.RightToLeft.No
+    Me.AlertText.Size = New System.Drawing.Size(252, 63)
+    Me.AlertText.TabIndex = 0
+    Me.AlertText.Text = "Text1"
     '
     'CancellButton
     '
@@ -82,14 +82,14 @@ Partial Class FrmCheck
     Me.ConfirmButton.Text = "Continue"
     Me.ConfirmButton.UseVisualStyleBackColor = False
     '
-    'PictureBox1
+    'AlertIcon
     '
-    Me.PictureBox1.Image = CType(resources.GetObject("PictureBox1.Image"), System.Drawing.Image)
-    Me.PictureBox1.Location = New System.Drawing.Point(40, 32)
-    Me.PictureBox1.Name = "PictureBox1"
-    Me.PictureBox1.Size = New System.Drawing.Size(33, 33)
-    Me.PictureBox1.TabIndex = 3
-    Me.PictureBox1.TabStop = False
+    Me.AlertIcon.Image = CType(resources.GetObject("PictureBox1.Image"), System.Drawing.Image)
+    Me.AlertIcon.Location = New System.Drawing.Point(40, 32)
+    Me.AlertIcon.Name = "PictureBox1"
+    Me.AlertIcon.Size = New System.Drawing.Size(33, 33)
+    Me.AlertIcon.TabIndex = 3
+    Me.AlertIcon.TabStop = False
     '
     'frmCheck
     '
@@ -97,8 +97,8 @@ Partial Class FrmCheck
     Me.BackColor = System.Drawing.SystemColors.Control
     Me.ClientSize = New System.Drawing.Size(457, 176)
     Me.ControlBox = False
-    Me.Controls.Add(Me.PictureBox1)
-    Me.Controls.Add(Me.Text1)
+    Me.Controls.Add(Me.AlertIcon)
+    Me.Controls.Add(Me.AlertText)
     Me.Controls.Add(Me.CancellButton)
     Me.Controls.Add(Me.ConfirmButton)
     Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -109,7 +109,7 @@ Partial Class FrmCheck
     Me.RightToLeft = System.Windows.Forms.RightToLeft.No
     Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
     Me.Text = "Form1"
-    CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
+    CType(Me.AlertIcon, System.ComponentModel.ISupportInitialize).EndInit()
     Me.ResumeLayout(False)
     Me.PerformLayout()
 

@@ -38,11 +38,11 @@ Partial Class FrmPortProperty
         Me.BufferSizeBox = New System.Windows.Forms.GroupBox()
         Me.CboBuffer = New System.Windows.Forms.ComboBox()
         Me.FlowControlBox = New System.Windows.Forms.GroupBox()
-        Me.OptFlow3 = New System.Windows.Forms.RadioButton()
+        Me.FlowOptionXonRts = New System.Windows.Forms.RadioButton()
         Me.FlowOptionNone = New System.Windows.Forms.RadioButton()
-        Me.OptFlow1 = New System.Windows.Forms.RadioButton()
+        Me.FlowOptionXonXoff = New System.Windows.Forms.RadioButton()
         Me.FlowOptionHardware = New System.Windows.Forms.RadioButton()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.ConfirmButton = New System.Windows.Forms.Button()
         Me.CancellButton = New System.Windows.Forms.Button()
         Me.GroupBoxAdvanced = New System.Windows.Forms.GroupBox()
         Me.CheckBoxSafeUSB = New System.Windows.Forms.CheckBox()
@@ -159,9 +159,9 @@ Partial Class FrmPortProperty
         '
         'FlowControlBox
         '
-        Me.FlowControlBox.Controls.Add(Me.OptFlow3)
+        Me.FlowControlBox.Controls.Add(Me.FlowOptionXonRts)
         Me.FlowControlBox.Controls.Add(Me.FlowOptionNone)
-        Me.FlowControlBox.Controls.Add(Me.OptFlow1)
+        Me.FlowControlBox.Controls.Add(Me.FlowOptionXonXoff)
         Me.FlowControlBox.Controls.Add(Me.FlowOptionHardware)
         Me.FlowControlBox.Location = New System.Drawing.Point(233, 11)
         Me.FlowControlBox.Name = "GroupBox3"
@@ -170,14 +170,14 @@ Partial Class FrmPortProperty
         Me.FlowControlBox.TabStop = False
         Me.FlowControlBox.Text = "Flow Control"
         '
-        'OptFlow3
+        'FlowOptionXonRts
         '
-        Me.OptFlow3.AllowDrop = True
-        Me.OptFlow3.Location = New System.Drawing.Point(22, 106)
-        Me.OptFlow3.Name = "optFlow3"
-        Me.OptFlow3.Size = New System.Drawing.Size(120, 21)
-        Me.OptFlow3.TabIndex = 3
-        Me.OptFlow3.Text = "Xon/RTS"
+        Me.FlowOptionXonRts.AllowDrop = True
+        Me.FlowOptionXonRts.Location = New System.Drawing.Point(22, 106)
+        Me.FlowOptionXonRts.Name = "optFlow3"
+        Me.FlowOptionXonRts.Size = New System.Drawing.Size(120, 21)
+        Me.FlowOptionXonRts.TabIndex = 3
+        Me.FlowOptionXonRts.Text = "Xon/RTS"
         '
         'FlowOptionNone
         '
@@ -188,14 +188,14 @@ Partial Class FrmPortProperty
         Me.FlowOptionNone.TabIndex = 2
         Me.FlowOptionNone.Text = "None"
         '
-        'OptFlow1
+        'FlowOptionXonXoff
         '
-        Me.OptFlow1.AllowDrop = True
-        Me.OptFlow1.Location = New System.Drawing.Point(22, 54)
-        Me.OptFlow1.Name = "optFlow1"
-        Me.OptFlow1.Size = New System.Drawing.Size(120, 21)
-        Me.OptFlow1.TabIndex = 1
-        Me.OptFlow1.Text = "Xon/Xoff"
+        Me.FlowOptionXonXoff.AllowDrop = True
+        Me.FlowOptionXonXoff.Location = New System.Drawing.Point(22, 54)
+        Me.FlowOptionXonXoff.Name = "optFlow1"
+        Me.FlowOptionXonXoff.Size = New System.Drawing.Size(120, 21)
+        Me.FlowOptionXonXoff.TabIndex = 1
+        Me.FlowOptionXonXoff.Text = "Xon/Xoff"
         '
         'FlowOptionHardware
         '
@@ -206,14 +206,14 @@ Partial Class FrmPortProperty
         Me.FlowOptionHardware.TabIndex = 0
         Me.FlowOptionHardware.Text = "Hardware"
         '
-        'Button1
+        'ConfirmButton
         '
-        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.Button1.Location = New System.Drawing.Point(58, 252)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(146, 28)
-        Me.Button1.TabIndex = 3
-        Me.Button1.Text = "OK"
+        Me.ConfirmButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.ConfirmButton.Location = New System.Drawing.Point(58, 252)
+        Me.ConfirmButton.Name = "Button1"
+        Me.ConfirmButton.Size = New System.Drawing.Size(146, 28)
+        Me.ConfirmButton.TabIndex = 3
+        Me.ConfirmButton.Text = "OK"
         '
         'CancellButton
         '
@@ -246,12 +246,12 @@ Partial Class FrmPortProperty
         '
         'FrmPortProperty
         '
-        Me.AcceptButton = Me.Button1
+        Me.AcceptButton = Me.ConfirmButton
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.CancelButton = Me.CancellButton
         Me.ClientSize = New System.Drawing.Size(442, 293)
         Me.Controls.Add(Me.GroupBoxAdvanced)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.ConfirmButton)
         Me.Controls.Add(Me.CancellButton)
         Me.Controls.Add(Me.BufferSizeBox)
         Me.Controls.Add(Me.FlowControlBox)
@@ -280,14 +280,14 @@ Partial Class FrmPortProperty
 	Friend WithEvents ParityLabel As System.Windows.Forms.Label
 	Friend WithEvents StopBitsLabel As System.Windows.Forms.Label
 	Friend WithEvents FlowControlBox As System.Windows.Forms.GroupBox
-	Friend WithEvents Button1 As System.Windows.Forms.Button
+	Friend WithEvents ConfirmButton As System.Windows.Forms.Button
 	Friend WithEvents CancellButton As System.Windows.Forms.Button
 	Friend WithEvents SpeedCombo As System.Windows.Forms.ComboBox
 	Friend WithEvents StopBitsCombo As System.Windows.Forms.ComboBox
 	Friend WithEvents ParityCombo As System.Windows.Forms.ComboBox
 	Friend WithEvents DataBitsCombo As System.Windows.Forms.ComboBox
-	Friend WithEvents OptFlow3 As System.Windows.Forms.RadioButton
+	Friend WithEvents FlowOptionXonRts As System.Windows.Forms.RadioButton
 	Friend WithEvents FlowOptionNone As System.Windows.Forms.RadioButton
-	Friend WithEvents OptFlow1 As System.Windows.Forms.RadioButton
+	Friend WithEvents FlowOptionXonXoff As System.Windows.Forms.RadioButton
 	Friend WithEvents FlowOptionHardware As System.Windows.Forms.RadioButton
 End Class

@@ -69,11 +69,11 @@ Public Class FrmPortProperty
 			Case Handshake.None
 				FlowOptionNone.Checked = True
 			Case Handshake.XOnXOff
-				OptFlow1.Checked = True
+				FlowOptionXonXoff.Checked = True
 			Case Handshake.RequestToSend
 				FlowOptionHardware.Checked = True
 			Case Handshake.RequestToSendXOnXOff
-				OptFlow3.Checked = True
+				FlowOptionXonRts.Checked = True
 		End Select
         CheckBoxSafeUSB.Checked = Options.Caltelio.Port.USBReliableTransfer
     End Sub
@@ -82,7 +82,7 @@ Public Class FrmPortProperty
 		iFlow = Handshake.RequestToSend
 	End Sub
 
-	Private Sub ClickFlowXonXoff(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow1.Click
+	Private Sub ClickFlowXonXoff(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionXonXoff.Click
 		iFlow = Handshake.XOnXOff
 	End Sub
 
@@ -90,7 +90,7 @@ Public Class FrmPortProperty
 		iFlow = Handshake.None
 	End Sub
 
-	Private Sub ClickFlowXonRts(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OptFlow3.Click
+	Private Sub ClickFlowXonRts(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlowOptionXonRts.Click
 		iFlow = Handshake.RequestToSendXOnXOff
 	End Sub
 
@@ -98,7 +98,7 @@ Public Class FrmPortProperty
 	''' If the speed text is not a whole number, Convert.ToInt32 throws on the first line, before
 	''' any setting is applied.
 	''' </summary>
-	Private Sub ConfirmClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+	Private Sub ConfirmClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConfirmButton.Click
         ' set the baud rate
         PortParams.BaudRate = System.Convert.ToInt32(SpeedCombo.Text)
         FrmTerminal.DefInstance.AxMSCom.Handshake = iFlow

@@ -119,8 +119,8 @@ LabelExit:
 		End If
 		
 		With FrmWait.DefInstance
-			.Image1.Visible = True
-			.Label1.Text = My.Resources.Strings.WaitForDetectingDevicePortAlert
+			.WaitImage.Visible = True
+			.MessageLabel.Text = My.Resources.Strings.WaitForDetectingDevicePortAlert
 			.Show(Me)
 		End With
 		
@@ -215,7 +215,7 @@ LabelExit:
 	Private Function ShowCheckDialogBeforeConnection() As Boolean
 		Dim d = New FrmCheck With {.Text = My.Resources.Strings.DeviceConnection}
 		
-		d.Text1.Text = My.Resources.Strings.CheckDeviceAlert
+		d.AlertText.Text = My.Resources.Strings.CheckDeviceAlert
 		d.ConfirmButton.Text = My.Resources.Strings.ContinueText
 		d.CancellButton.Text = My.Resources.Strings.Cancel
 
@@ -714,7 +714,7 @@ LabelEndFontChange:
 
 		With FrmCheck.DefInstance
 			.Text = My.Resources.Strings.MimicConnection
-			.Text1.Text = My.Resources.Strings.CheckMimicAlert
+			.AlertText.Text = My.Resources.Strings.CheckMimicAlert
 			.ConfirmButton.Text = My.Resources.Strings.ContinueText
 			.CancellButton.Text = My.Resources.Strings.Cancel
 		End With

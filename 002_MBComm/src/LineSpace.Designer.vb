@@ -36,7 +36,7 @@ Partial Class LineSpace
 	'It can be modified using the Windows Form Designer.
 	'Do not modify it using the code editor.
     Public WithEvents CancellButton As System.Windows.Forms.Button
-    Public WithEvents Command1 As System.Windows.Forms.Button
+    Public WithEvents ConfirmButton As System.Windows.Forms.Button
     Friend WithEvents SerialNumberLabel As System.Windows.Forms.Label
     Friend WithEvents SerialNumberBox As System.Windows.Forms.TextBox
     Friend WithEvents VersionLabel As System.Windows.Forms.Label
@@ -46,7 +46,7 @@ Partial Class LineSpace
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(LineSpace))
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(components)
         Me.CancellButton = New System.Windows.Forms.Button
-        Me.Command1 = New System.Windows.Forms.Button
+        Me.ConfirmButton = New System.Windows.Forms.Button
         Me.SerialNumberLabel = New System.Windows.Forms.Label
         Me.SerialNumberBox = New System.Windows.Forms.TextBox
         Me.VersionLabel = New System.Windows.Forms.Label
@@ -68,20 +68,20 @@ Partial Class LineSpace
         Me.CancellButton.Text = "&Cancel"
         Me.CancellButton.UseVisualStyleBackColor = False
         '
-        'Command1
+        'ConfirmButton
         '
-        Me.Command1.BackColor = System.Drawing.SystemColors.Control
-        Me.Command1.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Command1.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.Command1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Command1.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.Command1.Location = New System.Drawing.Point(73, 84)
-        Me.Command1.Name = "Command1"
-        Me.Command1.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Command1.Size = New System.Drawing.Size(74, 28)
-        Me.Command1.TabIndex = 1
-        Me.Command1.Text = "&OK"
-        Me.Command1.UseVisualStyleBackColor = False
+        Me.ConfirmButton.BackColor = System.Drawing.SystemColors.Control
+        Me.ConfirmButton.Cursor = System.Windows.Forms.Cursors.Default
+        Me.ConfirmButton.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.ConfirmButton.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ConfirmButton.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.ConfirmButton.Location = New System.Drawing.Point(73, 84)
+        Me.ConfirmButton.Name = "Command1"
+        Me.ConfirmButton.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ConfirmButton.Size = New System.Drawing.Size(74, 28)
+        Me.ConfirmButton.TabIndex = 1
+        Me.ConfirmButton.Text = "&OK"
+        Me.ConfirmButton.UseVisualStyleBackColor = False
         '
         'SerialNumberLabel
         '
@@ -131,7 +131,7 @@ Partial Class LineSpace
         Me.Controls.Add(Me.SerialNumberBox)
         Me.Controls.Add(Me.SerialNumberLabel)
         Me.Controls.Add(Me.CancellButton)
-        Me.Controls.Add(Me.Command1)
+        Me.Controls.Add(Me.ConfirmButton)
         Me.Cursor = System.Windows.Forms.Cursors.Default
         Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

@@ -29,7 +29,7 @@ Partial Friend Class MBDirView
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
 	Public ToolTip1 As System.Windows.Forms.ToolTip
-	Public WithEvents Timer1 As System.Windows.Forms.Timer
+	Public WithEvents FocusTimer As System.Windows.Forms.Timer
 	Public WithEvents UndeleteButton As System.Windows.Forms.Button
 	Public WithEvents DeleteAllButton As System.Windows.Forms.Button
 	Public WithEvents DeleteButton As System.Windows.Forms.Button
@@ -38,12 +38,12 @@ Partial Friend Class MBDirView
 	Public WithEvents DeleteAllLabel As System.Windows.Forms.Label
 	Public WithEvents DeleteSelectedLabel As System.Windows.Forms.Label
 	Public WithEvents FreeMemoryLabel As System.Windows.Forms.Label
-	Public WithEvents Frame2 As System.Windows.Forms.GroupBox
+	Public WithEvents MemoryBox As System.Windows.Forms.GroupBox
 	Public WithEvents ExitButton As System.Windows.Forms.Button
 	Public WithEvents ConfirmButton As System.Windows.Forms.Button
 	Public WithEvents FilenameField As System.Windows.Forms.TextBox
 	Public WithEvents SelectedFileLabel As System.Windows.Forms.Label
-	Public WithEvents Frame3 As System.Windows.Forms.GroupBox
+	Public WithEvents SelectedFileBox As System.Windows.Forms.GroupBox
 	Public WithEvents SizeLabel As System.Windows.Forms.Label
 	Public WithEvents FilesLabel As System.Windows.Forms.Label
 	Public WithEvents DeviceFileListWindow As System.Windows.Forms.GroupBox
@@ -60,8 +60,8 @@ Partial Friend Class MBDirView
         components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MBDirView))
         ToolTip1 = New ToolTip(components)
-        Timer1 = New Timer(components)
-        Frame2 = New GroupBox()
+        FocusTimer = New Timer(components)
+        MemoryBox = New GroupBox()
         UndeleteButton = New Button()
         DeleteAllButton = New Button()
         DeleteButton = New Button()
@@ -70,7 +70,7 @@ Partial Friend Class MBDirView
         DeleteAllLabel = New Label()
         DeleteSelectedLabel = New Label()
         FreeMemoryLabel = New Label()
-        Frame3 = New GroupBox()
+        SelectedFileBox = New GroupBox()
         ExitButton = New Button()
         ConfirmButton = New Button()
         FilenameField = New TextBox()
@@ -83,36 +83,36 @@ Partial Friend Class MBDirView
         EncodingsSelection = New ComboBox()
         TranslationBox = New GroupBox()
         SwitchTranslationCheckbox = New CheckBox()
-        Frame2.SuspendLayout()
-        Frame3.SuspendLayout()
+        MemoryBox.SuspendLayout()
+        SelectedFileBox.SuspendLayout()
         DeviceFileListWindow.SuspendLayout()
         EncodingBox.SuspendLayout()
         TranslationBox.SuspendLayout()
         SuspendLayout()
         ' 
-        ' Timer1
+        ' FocusTimer
         ' 
-        Timer1.Interval = 50
+        FocusTimer.Interval = 50
         ' 
-        ' Frame2
+        ' MemoryBox
         ' 
-        Frame2.BackColor = SystemColors.Control
-        Frame2.Controls.Add(UndeleteButton)
-        Frame2.Controls.Add(DeleteAllButton)
-        Frame2.Controls.Add(DeleteButton)
-        Frame2.Controls.Add(DeviceMemoryField)
-        Frame2.Controls.Add(UndeleteLabel)
-        Frame2.Controls.Add(DeleteAllLabel)
-        Frame2.Controls.Add(DeleteSelectedLabel)
-        Frame2.Controls.Add(FreeMemoryLabel)
-        Frame2.Font = New Font("Arial", 8F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
-        Frame2.ForeColor = SystemColors.ControlText
-        Frame2.Location = New Point(283, 9)
-        Frame2.Name = "Frame2"
-        Frame2.RightToLeft = RightToLeft.No
-        Frame2.Size = New Size(169, 236)
-        Frame2.TabIndex = 8
-        Frame2.TabStop = False
+        MemoryBox.BackColor = SystemColors.Control
+        MemoryBox.Controls.Add(UndeleteButton)
+        MemoryBox.Controls.Add(DeleteAllButton)
+        MemoryBox.Controls.Add(DeleteButton)
+        MemoryBox.Controls.Add(DeviceMemoryField)
+        MemoryBox.Controls.Add(UndeleteLabel)
+        MemoryBox.Controls.Add(DeleteAllLabel)
+        MemoryBox.Controls.Add(DeleteSelectedLabel)
+        MemoryBox.Controls.Add(FreeMemoryLabel)
+        MemoryBox.Font = New Font("Arial", 8F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
+        MemoryBox.ForeColor = SystemColors.ControlText
+        MemoryBox.Location = New Point(283, 9)
+        MemoryBox.Name = "Frame2"
+        MemoryBox.RightToLeft = RightToLeft.No
+        MemoryBox.Size = New Size(169, 236)
+        MemoryBox.TabIndex = 8
+        MemoryBox.TabStop = False
         ' 
         ' UndeleteButton
         ' 
@@ -223,21 +223,21 @@ Partial Friend Class MBDirView
         FreeMemoryLabel.TabIndex = 9
         FreeMemoryLabel.Text = "&Memory Free(Byte):"
         ' 
-        ' Frame3
+        ' SelectedFileBox
         ' 
-        Frame3.BackColor = SystemColors.Control
-        Frame3.Controls.Add(ExitButton)
-        Frame3.Controls.Add(ConfirmButton)
-        Frame3.Controls.Add(FilenameField)
-        Frame3.Controls.Add(SelectedFileLabel)
-        Frame3.Font = New Font("Arial", 8F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
-        Frame3.ForeColor = SystemColors.ControlText
-        Frame3.Location = New Point(8, 243)
-        Frame3.Name = "Frame3"
-        Frame3.RightToLeft = RightToLeft.No
-        Frame3.Size = New Size(444, 80)
-        Frame3.TabIndex = 3
-        Frame3.TabStop = False
+        SelectedFileBox.BackColor = SystemColors.Control
+        SelectedFileBox.Controls.Add(ExitButton)
+        SelectedFileBox.Controls.Add(ConfirmButton)
+        SelectedFileBox.Controls.Add(FilenameField)
+        SelectedFileBox.Controls.Add(SelectedFileLabel)
+        SelectedFileBox.Font = New Font("Arial", 8F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
+        SelectedFileBox.ForeColor = SystemColors.ControlText
+        SelectedFileBox.Location = New Point(8, 243)
+        SelectedFileBox.Name = "Frame3"
+        SelectedFileBox.RightToLeft = RightToLeft.No
+        SelectedFileBox.Size = New Size(444, 80)
+        SelectedFileBox.TabIndex = 3
+        SelectedFileBox.TabStop = False
         ' 
         ' ExitButton
         ' 
@@ -396,8 +396,8 @@ Partial Friend Class MBDirView
         ClientSize = New Size(552, 447)
         Controls.Add(TranslationBox)
         Controls.Add(EncodingBox)
-        Controls.Add(Frame2)
-        Controls.Add(Frame3)
+        Controls.Add(MemoryBox)
+        Controls.Add(SelectedFileBox)
         Controls.Add(DeviceFileListWindow)
         Cursor = Cursors.Default
         Font = New Font("Arial", 8F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
@@ -410,10 +410,10 @@ Partial Friend Class MBDirView
         RightToLeft = RightToLeft.No
         StartPosition = FormStartPosition.Manual
         Text = "MB Memory Management"
-        Frame2.ResumeLayout(False)
-        Frame2.PerformLayout()
-        Frame3.ResumeLayout(False)
-        Frame3.PerformLayout()
+        MemoryBox.ResumeLayout(False)
+        MemoryBox.PerformLayout()
+        SelectedFileBox.ResumeLayout(False)
+        SelectedFileBox.PerformLayout()
         DeviceFileListWindow.ResumeLayout(False)
         EncodingBox.ResumeLayout(False)
         TranslationBox.ResumeLayout(False)

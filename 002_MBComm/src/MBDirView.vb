@@ -378,14 +378,14 @@ Friend Class MBDirView
                 ConfirmButton.Enabled = True
                 ' Moves focus to the filename once, 50 ms after the form appears. The tick
                 ' disables the timer.
-                Timer1.Enabled = True
+                FocusTimer.Enabled = True
                 TranslationBox.Enabled = False
                 TranslationBox.Visible = False
             Else
                 If MBManagement Then
                     Me.Text = My.Resources.Strings.DeviceMemoryManagement
                     ConfirmButton.Text = My.Resources.Strings.Rename
-                    Timer1.Enabled = True
+                    FocusTimer.Enabled = True
                     TranslationBox.Enabled = False
                     TranslationBox.Visible = False
                 Else
@@ -455,8 +455,8 @@ Friend Class MBDirView
         FilenameField.SelectionStart = FilenameField.Text.Length()
     End Sub
 
-    Private Sub Timer1_Tick(eventSender As Object, eventArgs As EventArgs) Handles Timer1.Tick
-        Timer1.Enabled = False
+    Private Sub FocusTimer_Tick(eventSender As Object, eventArgs As EventArgs) Handles FocusTimer.Tick
+        FocusTimer.Enabled = False
         FilenameField.Focus()
     End Sub
 End Class

@@ -42,10 +42,10 @@ Friend Class SelLanguage
             m_vb6FormDefInstance = Value
         End Set
     End Property
-    Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
+    Private Sub ConfirmButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ConfirmButton.Click
         ' Series C, D and E have no table for some numbers, so their entries are shifted, e.g.
         ' series C Brazilian at index 3 is stored as 5. G and S shift only their later entries.
-        SLanguage = Combo1.SelectedIndex
+        SLanguage = LanguageCombo.SelectedIndex
         If SLanguage > 2 Then
             Select Case Mid(SendFileName, 4, 1).ToUpper
                 Case "C"
@@ -72,54 +72,54 @@ Friend Class SelLanguage
         NoChange = False
         Close()
     End Sub
-    Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click
+    Private Sub CancellButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CancellButton.Click
         Close()
     End Sub
     Private Sub SelLanguage_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Combo1.Items.Clear()
-        Combo1.Items.Add(My.Resources.Strings.EnglishAustralia)
-        Combo1.Items.Add(My.Resources.Strings.EnglishUK)
-        Combo1.Items.Add(My.Resources.Strings.EnglishUSA)
+        LanguageCombo.Items.Clear()
+        LanguageCombo.Items.Add(My.Resources.Strings.EnglishAustralia)
+        LanguageCombo.Items.Add(My.Resources.Strings.EnglishUK)
+        LanguageCombo.Items.Add(My.Resources.Strings.EnglishUSA)
         ' SendFileName needs at least four characters here.
         Select Case SendFileName.ToUpper()(3)
             Case "A"
-                Combo1.Items.Add(My.Resources.Strings.French)
-                Combo1.Items.Add(My.Resources.Strings.Spanish)
-                Combo1.Items.Add(My.Resources.Strings.Italian)
+                LanguageCombo.Items.Add(My.Resources.Strings.French)
+                LanguageCombo.Items.Add(My.Resources.Strings.Spanish)
+                LanguageCombo.Items.Add(My.Resources.Strings.Italian)
             Case "B"
-                Combo1.Items.Add(My.Resources.Strings.Lithuanian)
-                Combo1.Items.Add(My.Resources.Strings.Czech)
-                Combo1.Items.Add(My.Resources.Strings.Russian)
-                Combo1.Items.Add(My.Resources.Strings.German)
-                Combo1.Items.Add(My.Resources.Strings.Polish)
-                Combo1.Items.Add(My.Resources.Strings.Latvian)
-                Combo1.Items.Add(My.Resources.Strings.Slovenian)
+                LanguageCombo.Items.Add(My.Resources.Strings.Lithuanian)
+                LanguageCombo.Items.Add(My.Resources.Strings.Czech)
+                LanguageCombo.Items.Add(My.Resources.Strings.Russian)
+                LanguageCombo.Items.Add(My.Resources.Strings.German)
+                LanguageCombo.Items.Add(My.Resources.Strings.Polish)
+                LanguageCombo.Items.Add(My.Resources.Strings.Latvian)
+                LanguageCombo.Items.Add(My.Resources.Strings.Slovenian)
             Case "C"
-                Combo1.Items.Add(My.Resources.Strings.Brazilian)
-                Combo1.Items.Add(My.Resources.Strings.Portuguese)
-                Combo1.Items.Add(My.Resources.Strings.Greek)
+                LanguageCombo.Items.Add(My.Resources.Strings.Brazilian)
+                LanguageCombo.Items.Add(My.Resources.Strings.Portuguese)
+                LanguageCombo.Items.Add(My.Resources.Strings.Greek)
             Case "D"
-                Combo1.Items.Add(My.Resources.Strings.Finnish)
-                Combo1.Items.Add(My.Resources.Strings.Swedish)
-                Combo1.Items.Add(My.Resources.Strings.Norwegian)
-                Combo1.Items.Add(My.Resources.Strings.Dutch)
+                LanguageCombo.Items.Add(My.Resources.Strings.Finnish)
+                LanguageCombo.Items.Add(My.Resources.Strings.Swedish)
+                LanguageCombo.Items.Add(My.Resources.Strings.Norwegian)
+                LanguageCombo.Items.Add(My.Resources.Strings.Dutch)
             Case "E"
-                Combo1.Items.Add(My.Resources.Strings.Korean)
-                Combo1.Items.Add(My.Resources.Strings.Chinese)
+                LanguageCombo.Items.Add(My.Resources.Strings.Korean)
+                LanguageCombo.Items.Add(My.Resources.Strings.Chinese)
             Case "F"
-                Combo1.Items.Add(My.Resources.Strings.Turkish)
+                LanguageCombo.Items.Add(My.Resources.Strings.Turkish)
             Case "G"
-                Combo1.Items.Add(My.Resources.Strings.French)
-                Combo1.Items.Add(My.Resources.Strings.Arabic)
-                Combo1.Items.Add(My.Resources.Strings.Dutch)
+                LanguageCombo.Items.Add(My.Resources.Strings.French)
+                LanguageCombo.Items.Add(My.Resources.Strings.Arabic)
+                LanguageCombo.Items.Add(My.Resources.Strings.Dutch)
             Case "H"
-                Combo1.Items.Add(My.Resources.Strings.SriLanka)
+                LanguageCombo.Items.Add(My.Resources.Strings.SriLanka)
             Case "S"
-                Combo1.Items.Add(My.Resources.Strings.French)
-                Combo1.Items.Add(My.Resources.Strings.Canadian)
-                Combo1.Items.Add(My.Resources.Strings.German)
+                LanguageCombo.Items.Add(My.Resources.Strings.French)
+                LanguageCombo.Items.Add(My.Resources.Strings.Canadian)
+                LanguageCombo.Items.Add(My.Resources.Strings.German)
         End Select
-        ' Reverses the mapping in Command1_Click, e.g. series C table 5 shows at index 3. Series
+        ' Reverses the mapping in ConfirmButton_Click, e.g. series C table 5 shows at index 3. Series
         ' A, B, F and H use SLanguage unchanged.
         Dim language As Integer = SLanguage
         If language > 2 Then
@@ -145,7 +145,7 @@ Friend Class SelLanguage
                 Case "F"
             End Select
         End If
-        Combo1.SelectedIndex = language
+        LanguageCombo.SelectedIndex = language
         NoChange = True
     End Sub
 End Class

@@ -444,8 +444,8 @@ Partial Friend Class frmTerminal
             devstd1 = "s1"
             devstd2 = "s2"
         End If
-        frmWait.DefInstance.Image1.Visible = True
-        frmWait.DefInstance.Label1.Text = LoadString(125)
+        frmWait.DefInstance.WaitImage.Visible = True
+        frmWait.DefInstance.MessageLabel.Text = LoadString(125)
 
         frmWait.DefInstance.Show(Me)
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -533,7 +533,7 @@ Partial Friend Class frmTerminal
 
         dialog = New frmCheck
         dialog.Text = LoadString(127)
-        dialog.Text1.Text = LoadString(128)
+        dialog.AlertText.Text = LoadString(128)
         dialog.Command1.Text = LoadString(34)
         dialog.Command2.Text = LoadString(26)
         rc = dialog.ShowDialog(Me)

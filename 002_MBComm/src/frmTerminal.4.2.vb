@@ -235,7 +235,7 @@ Partial Friend Class frmTerminal
             AxMSCom.BaudRate = 9600
             portparams = Nothing
             frmCheck.DefInstance.Text = LoadString(139)
-            frmCheck.DefInstance.Text1.Text = LoadString(183)
+            frmCheck.DefInstance.AlertText.Text = LoadString(183)
             frmCheck.DefInstance.Command1.Text = LoadString(34)
             frmCheck.DefInstance.Command2.Text = LoadString(26)
             'show a dialog to ask if the user has turned the Mimic computer on

@@ -19,7 +19,7 @@ Partial Class FrmUpdate
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents SelectionBox As System.Windows.Forms.GroupBox
     Friend WithEvents UpgradeModelOption As System.Windows.Forms.RadioButton
     Friend WithEvents UpgradeSoftwareOption As System.Windows.Forms.RadioButton
     Friend WithEvents ConfirmButton As System.Windows.Forms.Button
@@ -27,25 +27,25 @@ Partial Class FrmUpdate
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmUpdate))
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.SelectionBox = New System.Windows.Forms.GroupBox()
         Me.UpgradeModelOption = New System.Windows.Forms.RadioButton()
         Me.UpgradeSoftwareOption = New System.Windows.Forms.RadioButton()
         Me.ConfirmButton = New System.Windows.Forms.Button()
         Me.CancellButton = New System.Windows.Forms.Button()
-        Me.GroupBox1.SuspendLayout()
+        Me.SelectionBox.SuspendLayout()
         Me.SuspendLayout()
         '
-        'GroupBox1
+        'SelectionBox
         '
-        Me.GroupBox1.Controls.Add(Me.UpgradeModelOption)
-        Me.GroupBox1.Controls.Add(Me.UpgradeSoftwareOption)
-        Me.GroupBox1.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GroupBox1.Location = New System.Drawing.Point(12, 1)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(351, 119)
-        Me.GroupBox1.TabIndex = 1
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Selection"
+        Me.SelectionBox.Controls.Add(Me.UpgradeModelOption)
+        Me.SelectionBox.Controls.Add(Me.UpgradeSoftwareOption)
+        Me.SelectionBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SelectionBox.Location = New System.Drawing.Point(12, 1)
+        Me.SelectionBox.Name = "GroupBox1"
+        Me.SelectionBox.Size = New System.Drawing.Size(351, 119)
+        Me.SelectionBox.TabIndex = 1
+        Me.SelectionBox.TabStop = False
+        Me.SelectionBox.Text = "Selection"
         '
         'UpgradeModelOption
         '
@@ -93,7 +93,7 @@ Partial Class FrmUpdate
         Me.ClientSize = New System.Drawing.Size(375, 166)
         Me.Controls.Add(Me.CancellButton)
         Me.Controls.Add(Me.ConfirmButton)
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.SelectionBox)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
@@ -101,8 +101,8 @@ Partial Class FrmUpdate
         Me.Name = "frmUpdate"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Caltelio Upgrade"
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.SelectionBox.ResumeLayout(False)
+        Me.SelectionBox.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub

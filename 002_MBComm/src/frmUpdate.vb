@@ -10,7 +10,7 @@ Public Class FrmUpdate
     End Property
     Private Sub FrmUpdate_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Text = My.Resources.Strings.DeviceUpgrade
-        GroupBox1.Text = My.Resources.Strings.Selection
+        SelectionBox.Text = My.Resources.Strings.Selection
         UpgradeSoftwareOption.Text = My.Resources.Strings.UpgradeSoftware
         UpgradeModelOption.Text = My.Resources.Strings.UpgradeModel
         CancellButton.Text = My.Resources.Strings.Cancel

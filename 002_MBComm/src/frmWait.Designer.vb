@@ -35,39 +35,39 @@ Partial Class FrmWait
 	'NOTE: The following procedure is required by the Windows Form Designer
 	'It can be modified using the Windows Form Designer.
 	'Do not modify it using the code editor.
-    Public WithEvents Image1 As System.Windows.Forms.PictureBox
-    Public WithEvents Label1 As System.Windows.Forms.Label
+    Public WithEvents WaitImage As System.Windows.Forms.PictureBox
+    Public WithEvents MessageLabel As System.Windows.Forms.Label
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmWait))
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(components)
-        Me.Image1 = New System.Windows.Forms.PictureBox
-        Me.Label1 = New System.Windows.Forms.Label
-        CType(Me.Image1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.WaitImage = New System.Windows.Forms.PictureBox
+        Me.MessageLabel = New System.Windows.Forms.Label
+        CType(Me.WaitImage, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'Image1
+        'WaitImage
         '
-        Me.Image1.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Image1.Image = CType(resources.GetObject("Image1.Image"), System.Drawing.Image)
-        Me.Image1.Location = New System.Drawing.Point(8, 17)
-        Me.Image1.Name = "Image1"
-        Me.Image1.Size = New System.Drawing.Size(34, 35)
-        Me.Image1.TabIndex = 0
-        Me.Image1.TabStop = False
+        Me.WaitImage.Cursor = System.Windows.Forms.Cursors.Default
+        Me.WaitImage.Image = CType(resources.GetObject("Image1.Image"), System.Drawing.Image)
+        Me.WaitImage.Location = New System.Drawing.Point(8, 17)
+        Me.WaitImage.Name = "Image1"
+        Me.WaitImage.Size = New System.Drawing.Size(34, 35)
+        Me.WaitImage.TabIndex = 0
+        Me.WaitImage.TabStop = False
         '
-        'Label1
+        'MessageLabel
         '
-        Me.Label1.BackColor = System.Drawing.SystemColors.Control
-        Me.Label1.Cursor = System.Windows.Forms.Cursors.Default
-        Me.Label1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label1.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.Label1.Location = New System.Drawing.Point(58, 17)
-        Me.Label1.Name = "Label1"
-        Me.Label1.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Label1.Size = New System.Drawing.Size(260, 45)
-        Me.Label1.TabIndex = 0
-        Me.Label1.Text = "Please Wait for Loading CalteLio System Settings..."
+        Me.MessageLabel.BackColor = System.Drawing.SystemColors.Control
+        Me.MessageLabel.Cursor = System.Windows.Forms.Cursors.Default
+        Me.MessageLabel.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.MessageLabel.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.MessageLabel.Location = New System.Drawing.Point(58, 17)
+        Me.MessageLabel.Name = "Label1"
+        Me.MessageLabel.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.MessageLabel.Size = New System.Drawing.Size(260, 45)
+        Me.MessageLabel.TabIndex = 0
+        Me.MessageLabel.Text = "Please Wait for Loading CalteLio System Settings..."
         '
         'frmWait
         '
@@ -75,8 +75,8 @@ Partial Class FrmWait
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.ClientSize = New System.Drawing.Size(390, 84)
         Me.ControlBox = False
-        Me.Controls.Add(Me.Image1)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.WaitImage)
+        Me.Controls.Add(Me.MessageLabel)
         Me.Cursor = System.Windows.Forms.Cursors.Default
         Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Location = New System.Drawing.Point(5, 5)
@@ -86,7 +86,7 @@ Partial Class FrmWait
         Me.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-        CType(Me.Image1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.WaitImage, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub

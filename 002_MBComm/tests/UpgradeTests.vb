@@ -30,7 +30,7 @@ Public Class UpgradeTests
                     Click(f, "Upgrade Model")
                     Return
                 ElseIf TypeOf f Is SelLanguage Then
-                    CType(f, SelLanguage).Combo1.SelectedIndex = 4
+                    CType(f, SelLanguage).LanguageCombo.SelectedIndex = 4
                 ElseIf f.GetType().Name = "DialogForm" Then
                     ChooseFile(f, Path.Combine(Data, file), "Open")
                     Return
