@@ -42,7 +42,7 @@ import xml.etree.ElementTree as ET
 # Constants taken from the client code
 # --------------------------------------------------------------------------------------------
 
-# Send_PCON_Command (FrmTerminal.2.vb) decodes the byte after "PC": these are the mode codes.
+# Send_PCON_Command (FrmTerminal.Menus.vb) decodes the byte after "PC": these are the mode codes.
 # The second of each pair is the ">40" variant (MB25C in the client: VCH1, language digit).
 MODES = collections.OrderedDict([
     ("normal", None),            # the code table number is sent instead

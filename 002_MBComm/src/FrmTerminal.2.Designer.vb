@@ -1,4 +1,0 @@
-Partial Class FrmTerminal
-    Inherits System.Windows.Forms.Form
-
-End Class
