@@ -6,7 +6,7 @@
 # Needs a display: run it from a desktop, or as `xvfb-run -a ./start.sh`. Extra arguments go to
 # the device stand-in (see stubs/device/device.py --help), e.g. `./start.sh --mode program-software`.
 cd "$(dirname "$0")"
-bin=002_MBComm/src/bin/Debug/net48
+bin=MBComm/src/bin/Debug/net48
 [ -f $bin/MBComm.exe ] || dotnet build MBComm.sln -nologo -v q || exit 1
 export MONO_REGISTRY_PATH=${MONO_REGISTRY_PATH:-$HOME/.mb-comm/registry} MONO_IOMAP=all
 mkdir -p "$MONO_REGISTRY_PATH"

@@ -14,9 +14,9 @@ if [ -z "$DISPLAY" ]; then
     sleep 1
 fi
 status=0
-for dll in MBUtils/tests/bin/Debug/net48/MBUtils.Tests.dll 002_MBComm/tests/bin/Debug/net48/MBComm.Tests.dll; do
+for dll in MBUtils/tests/bin/Debug/net48/MBUtils.Tests.dll MBComm/tests/bin/Debug/net48/MBComm.Tests.dll; do
     [ -f "$dll" ] || { echo "missing $dll"; status=1; continue; }
-    (cd "$(dirname "$dll")" && LD_PRELOAD=$OLDPWD/002_MBComm/src/bin/Debug/net48/libptymodem.so mono "$runner" "$(basename "$dll")" -noshadow -parallel none -xml "$scratch/$(basename "$dll").xml") || status=1
+    (cd "$(dirname "$dll")" && LD_PRELOAD=$OLDPWD/MBComm/src/bin/Debug/net48/libptymodem.so mono "$runner" "$(basename "$dll")" -noshadow -parallel none -xml "$scratch/$(basename "$dll").xml") || status=1
 done
 [ -n "$xvfb" ] && kill $xvfb
 # One closing line for all assemblies: N passed, N failed.

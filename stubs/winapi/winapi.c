@@ -1,6 +1,6 @@
 /*
  * winapi.c - native stand-in for the Windows user32 / kernel32 / gdi32
- * functions that MB-Comm calls (002_MBComm/src/NativeMethods.vb), so that the
+ * functions that MB-Comm calls (MBComm/src/NativeMethods.vb), so that the
  * program can run under Mono on Linux (X11).  Mono maps "user32", "kernel32"
  * and "gdi32" to this library with <dllmap> entries in the exe's .config.
  *

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class UpgradeTests
     Implements IDisposable
-    Private Shared ReadOnly Data As String = Path.Combine(Path.GetDirectoryName(StandInDevice.StubsFolder()), "002_MBComm", "tests", "Upgrade")
+    Private Shared ReadOnly Data As String = Path.Combine(Path.GetDirectoryName(StandInDevice.StubsFolder()), "MBComm", "tests", "Upgrade")
     ' V92A306.hex: 16 bytes at 0, 8 bytes at 0x20; the gap between is filled with 0xFF.
     Private Shared ReadOnly Image As Byte() = Text.Encoding.ASCII.GetBytes("Stand-in firmwar").
         Concat(Enumerable.Repeat(CByte(255), 16)).Concat(Text.Encoding.ASCII.GetBytes("e image" & vbLf)).ToArray()
