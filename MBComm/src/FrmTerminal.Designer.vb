@@ -51,7 +51,7 @@ Partial Friend Class FrmTerminal
 	Public ImgNotConnected0() As System.Windows.Forms.PictureBox
 	Public WithEvents MnuReceiveFile As System.Windows.Forms.MenuItem
 	Public WithEvents MnuDisplayFile As System.Windows.Forms.MenuItem
-	Public WithEvents M3 As System.Windows.Forms.MenuItem
+	Public WithEvents Bar0 As System.Windows.Forms.MenuItem
 	Public WithEvents MnuSendText As System.Windows.Forms.MenuItem
 	Public WithEvents MnuEmbossFile As System.Windows.Forms.MenuItem
 	Public WithEvents Bar1 As System.Windows.Forms.MenuItem

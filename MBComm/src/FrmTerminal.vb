@@ -40,7 +40,7 @@ Partial Friend Class FrmTerminal
         Me.MnuFile = New System.Windows.Forms.MenuItem()
         Me.MnuReceiveFile = New System.Windows.Forms.MenuItem()
         Me.MnuDisplayFile = New System.Windows.Forms.MenuItem()
-        Me.M3 = New System.Windows.Forms.MenuItem()
+        Me.Bar0 = New System.Windows.Forms.MenuItem()
         Me.MnuSendText = New System.Windows.Forms.MenuItem()
         Me.MnuEmbossFile = New System.Windows.Forms.MenuItem()
         Me.Bar1 = New System.Windows.Forms.MenuItem()
@@ -303,7 +303,7 @@ Partial Friend Class FrmTerminal
         'mnuFile
         '
         Me.MnuFile.Index = 0
-        Me.MnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuReceiveFile, Me.MnuDisplayFile, Me.M3, Me.MnuSendText, Me.MnuEmbossFile, Me.Bar1, Me.MnuChatMode, Me.MnuUpgradeMB, Me.Bar2, Me.MnuSaveScreen, Me.MnuClearScreen, Me.Bar3, Me.MnuFileExit})
+        Me.MnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MnuReceiveFile, Me.MnuDisplayFile, Me.Bar0, Me.MnuSendText, Me.MnuEmbossFile, Me.Bar1, Me.MnuChatMode, Me.MnuUpgradeMB, Me.Bar2, Me.MnuSaveScreen, Me.MnuClearScreen, Me.Bar3, Me.MnuFileExit})
         Me.MnuFile.Text = "&File"
         '
         'mnuReceiveFile
@@ -318,10 +318,10 @@ Partial Friend Class FrmTerminal
         Me.MnuDisplayFile.Index = 1
         Me.MnuDisplayFile.Text = "&Display File from MB..."
         '
-        'M3
+        'Bar0
         '
-        Me.M3.Index = 2
-        Me.M3.Text = "-"
+        Me.Bar0.Index = 2
+        Me.Bar0.Text = "-"
         '
         'mnuSendText
         '

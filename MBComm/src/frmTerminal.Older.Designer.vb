@@ -38,7 +38,7 @@ Friend Partial Class frmTerminal
         Me.mnuFile = New System.Windows.Forms.MenuItem
         Me.mnuReceiveFile = New System.Windows.Forms.MenuItem
         Me.mnuDisplayFile = New System.Windows.Forms.MenuItem
-        Me.M3 = New System.Windows.Forms.MenuItem
+        Me.Bar0 = New System.Windows.Forms.MenuItem
         Me.mnuSendText = New System.Windows.Forms.MenuItem
         Me.mnuEmbossFile = New System.Windows.Forms.MenuItem
         Me.Bar1 = New System.Windows.Forms.MenuItem
@@ -308,7 +308,7 @@ Friend Partial Class frmTerminal
         'mnuFile
         '
         Me.mnuFile.Index = 0
-        Me.mnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuReceiveFile, Me.mnuDisplayFile, Me.M3, Me.mnuSendText, Me.mnuEmbossFile, Me.Bar1, Me.mnuChatMode, Me.mnuUpgradeMB, Me.Bar2, Me.mnuSaveScreen, Me.mnuClearScreen, Me.Bar3, Me.mnuFileExit})
+        Me.mnuFile.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuReceiveFile, Me.mnuDisplayFile, Me.Bar0, Me.mnuSendText, Me.mnuEmbossFile, Me.Bar1, Me.mnuChatMode, Me.mnuUpgradeMB, Me.Bar2, Me.mnuSaveScreen, Me.mnuClearScreen, Me.Bar3, Me.mnuFileExit})
         Me.mnuFile.Text = "&File"
         '
         'mnuReceiveFile
@@ -323,10 +323,10 @@ Friend Partial Class frmTerminal
         Me.mnuDisplayFile.Index = 1
         Me.mnuDisplayFile.Text = "&Display File from MB..."
         '
-        'M3
+        'Bar0
         '
-        Me.M3.Index = 2
-        Me.M3.Text = "-"
+        Me.Bar0.Index = 2
+        Me.Bar0.Text = "-"
         '
         'mnuSendText
         '
