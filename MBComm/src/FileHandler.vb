@@ -168,10 +168,10 @@ Class FileHandler
             End If
             ' Disabling the timer first restarts the full 200 ms. DoEvents keeps the cancel button
             ' live. At 200 ms per byte, 3,000 bytes take at least 10 minutes.
-            terminal.Timer3.Enabled = False
-            terminal.Timer3.Interval = 200
-            terminal.Timer3.Enabled = True
-            Do While terminal.Timer3.Enabled
+            terminal.WaitTimer.Enabled = False
+            terminal.WaitTimer.Interval = 200
+            terminal.WaitTimer.Enabled = True
+            Do While terminal.WaitTimer.Enabled
                 Application.DoEvents()
             Loop
         End While
@@ -282,10 +282,10 @@ Class FileHandler
             If terminal.AccessibleName = "usb" Then
                 terminal.StartTiming()
                 SendFileToTutor(localPath, AxMSCom, terminal)
-                terminal.Timer3.Enabled = False
-                terminal.Timer3.Interval = 200
-                terminal.Timer3.Enabled = True
-                Do While terminal.Timer3.Enabled
+                terminal.WaitTimer.Enabled = False
+                terminal.WaitTimer.Interval = 200
+                terminal.WaitTimer.Enabled = True
+                Do While terminal.WaitTimer.Enabled
                     Application.DoEvents()
                 Loop
             Else
@@ -308,8 +308,8 @@ Class FileHandler
         ProgressDisplay.Close()
         If Not to_mimic Then
             ' There is a one-second pause before END_FILE_TRANSFER on non-mimic sends.
-            terminal.RestartTimer3(1000)
-            Do While terminal.Timer3.Enabled
+            terminal.RestartWaitTimer(1000)
+            Do While terminal.WaitTimer.Enabled
                 Application.DoEvents()
             Loop
             SendCommand(Commands.END_FILE_TRANSFER, 0, False, True)

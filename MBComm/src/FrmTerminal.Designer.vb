@@ -32,10 +32,10 @@ Partial Friend Class FrmTerminal
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
 	Public ToolTip1 As System.Windows.Forms.ToolTip
-	Public WithEvents Timer4 As System.Windows.Forms.Timer
-	Public WithEvents Timer3 As System.Windows.Forms.Timer
-	Public WithEvents Timer2 As System.Windows.Forms.Timer
-	Public WithEvents Timer1 As System.Windows.Forms.Timer
+	Public WithEvents ReplyEndTimer As System.Windows.Forms.Timer
+	Public WithEvents WaitTimer As System.Windows.Forms.Timer
+	Public WithEvents KoreanKeyTimer As System.Windows.Forms.Timer
+	Public WithEvents ConnectTimeTimer As System.Windows.Forms.Timer
 	Public WithEvents ImlToolbarIcons As System.Windows.Forms.ImageList
 	Public WithEvents _imgNotConnected_0 As System.Windows.Forms.PictureBox
 	Public WithEvents _imgConnected_0 As System.Windows.Forms.PictureBox

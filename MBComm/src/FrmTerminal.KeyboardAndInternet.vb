@@ -48,19 +48,19 @@ Partial Friend Class FrmTerminal
         End With
     End Sub
 #End Region
-    Private Sub Timer2_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer2.Tick
+    Private Sub KoreanKeyTimer_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles KoreanKeyTimer.Tick
         ' One-shot: disabling it reopens Korean chat sending in KeyPress and KeyUp.
-        Timer2.Enabled = False
+        KoreanKeyTimer.Enabled = False
     End Sub
 
-    Private Sub Timer3_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer3.Tick
-        Timer3.Enabled = False
-        Timer3.Interval = 1000
+    Private Sub WaitTimer_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles WaitTimer.Tick
+        WaitTimer.Enabled = False
+        WaitTimer.Interval = 1000
         ' The next start uses 1000 ms unless the caller sets another interval.
         WaitCmd = False
     End Sub
 
-    Private Sub Timer4_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer4.Tick
+    Private Sub ReplyEndTimer_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ReplyEndTimer.Tick
         If DoDir = True Then
             'dir command finished
             DoDir = False
@@ -141,7 +141,7 @@ Partial Friend Class FrmTerminal
             TxtTerm.SelectionStart = Len(TxtTerm.Text)
             Cursor.Current = Cursors.Default
         End If
-        Timer4.Enabled = False
+        ReplyEndTimer.Enabled = False
     End Sub
 
 
@@ -187,10 +187,10 @@ Partial Friend Class FrmTerminal
 
         ' polSpecial covers a single character and is cleared after every send.
         polSpecial = False
-        RestartTimer3(500)
+        RestartWaitTimer(500)
 
         Dim finished As Boolean
-        ' Waits until the output buffer drains, and on port "s1" also until CTS is raised; Timer3
+        ' Waits until the output buffer drains, and on port "s1" also until CTS is raised; WaitTimer
         ' ticking ends the wait, so True means drained in time and False means it gave up.
         Do
             If mbEmulatorMode = 0 Then
@@ -205,13 +205,13 @@ Partial Friend Class FrmTerminal
             Else
                 finished = True 'Force one pass through the data
             End If
-        Loop Until finished Or Not Timer3.Enabled
+        Loop Until finished Or Not WaitTimer.Enabled
 
-        Return Timer3.Enabled
+        Return WaitTimer.Enabled
 
     End Function
 
-	Private Sub Timer1_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer1.Tick
+	Private Sub ConnectTimeTimer_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ConnectTimeTimer.Tick
 		Dim newTime As TimeSpan = System.DateTime.Now.Subtract(StartTime)
 		' The "hh" specifier holds only the hours within a day, so a connection of 1 day 2 hours
 		' shows 02.
@@ -222,11 +222,11 @@ Partial Friend Class FrmTerminal
 		StartTime = Date.Now
 		TxtTerm.Focus()
 
-		Timer1.Enabled = True 'start updating the label
+		ConnectTimeTimer.Enabled = True 'start updating the label
 	End Sub
 
 	Private Sub StopTiming()
-		Timer1.Enabled = False 'stop updating
+		ConnectTimeTimer.Enabled = False 'stop updating
 		ConnectTime.Text = ""
 
 	End Sub
@@ -306,13 +306,13 @@ Partial Friend Class FrmTerminal
                     SendChar("{")
                 End If
             Else
-                If Not AlreadySend And Not Timer2.Enabled Then
+                If Not AlreadySend And Not KoreanKeyTimer.Enabled Then
 
-                    ' In Korean chat mode Timer2 blocks further sends until its next tick disables
+                    ' In Korean chat mode KoreanKeyTimer blocks further sends until its next tick disables
                     ' it.
                     If ValidLanguage = Constants.KoreanLanguage And MnuChatMode.Checked = True Then
                         KorCount = KorCount + 1
-                        Timer2.Enabled = True
+                        KoreanKeyTimer.Enabled = True
                         AlreadySend = True
                     End If
 
@@ -375,7 +375,7 @@ Partial Friend Class FrmTerminal
             End If
         Else
             'Kor
-            If (ValidLanguage = Constants.KoreanLanguage And TestVer = 1 And Timer2.Enabled = False) Then
+            If (ValidLanguage = Constants.KoreanLanguage And TestVer = 1 And KoreanKeyTimer.Enabled = False) Then
                 If AlreadySend = False Then
                     If e.KeyValue = Keys.OemCloseBrackets Then
                         SendChar("}")

@@ -385,10 +385,10 @@ Partial Friend Class FrmTerminal
                 ' As MBDirView does for a device file: the screen takes the text only when writable.
                 TxtTerm.ReadOnly = False
                 MnuMimicDisconnect.Enabled = False
-                ' In mimic mode the transfer is started on the mimic, and Timer4 gives it 30000
+                ' In mimic mode the transfer is started on the mimic, and ReplyEndTimer gives it 30000
                 ' ms.
-                Timer4.Interval = 30000
-                Timer4.Enabled = True
+                ReplyEndTimer.Interval = 30000
+                ReplyEndTimer.Enabled = True
             Else
                 MnuEmbossFile.Enabled = False
                 MnuMBMemory.Enabled = False

@@ -265,7 +265,7 @@ Partial Friend Class FrmTerminal
 	
 	''' <summary>
 	''' Asks for a save path, requests the file from the device or waits for the mimic, then loops
-	''' until the receive finishes, is cancelled or Timer4 stops. DirRet = 0 skips straight to
+	''' until the receive finishes, is cancelled or ReplyEndTimer stops. DirRet = 0 skips straight to
 	''' closing the log.
 	''' </summary>
 	Private Sub ReceiveFile()
@@ -407,12 +407,12 @@ Partial Friend Class FrmTerminal
 		If mimicOn Then
 			' The mimic waits for the user to press send, as the alert above asks, so it gets 30 s
 			' instead of 5 s.
-			Timer4.Interval = 30000
+			ReplyEndTimer.Interval = 30000
 		Else
-			Timer4.Interval = 5000
+			ReplyEndTimer.Interval = 5000
 		End If
 		
-		Timer4.Enabled = True
+		ReplyEndTimer.Enabled = True
 		ReceiveFinished = False
 		
 		If Not BootVersion Then
@@ -426,14 +426,14 @@ Partial Friend Class FrmTerminal
 		
 		StartTiming()
 		' DoEvents lets the serial and timer handlers run. The wait ends on CancelSend,
-		' ReceiveFinished, or Timer4 no longer being enabled.
+		' ReceiveFinished, or ReplyEndTimer no longer being enabled.
 		Do 
 			System.Windows.Forms.Application.DoEvents()
 			If Not BootVersion Then
 				ProgressDisplay.SetProgress(SentCharactersCount)
 				ProgressDisplay.ShowCancelButton(Not mimicOn)
 			End If
-		Loop Until CancelSend Or ReceiveFinished Or Not Timer4.Enabled
+		Loop Until CancelSend Or ReceiveFinished Or Not ReplyEndTimer.Enabled
 		ReceiveNoEcho = False
 		CancelSend = True
 		ProgressDisplay.Close()

@@ -18,8 +18,8 @@ Partial Friend Class FrmTerminal
         snd_header_file.Read(sound_headers, 0, sound_headers.Length)
         Trace.WriteLine(String.Format("AxMSCom.Write(...,...,{0:d}) - 2", sound_headers.Length))
         AxMSCom.Write(sound_headers, 0, sound_headers.Length)
-        RestartTimer3(250)
-        While Timer3.Enabled
+        RestartWaitTimer(250)
+        While WaitTimer.Enabled
             Application.DoEvents()
         End While
         WaitForAllDataSentOrCancel()
@@ -218,8 +218,8 @@ Partial Friend Class FrmTerminal
                 SendCommand(Commands.VCH + " " & SendFileName & SerialTxt & HVersion & If(MB25C, Chr(SLanguage + 48), ""), 1000, True, True)
                 BootIgnored = False
                 ' No answer within 15 seconds is taken as the refusal (5) is.
-                RestartTimer3(15000)
-                While flash_wait < 4 And Timer3.Enabled
+                RestartWaitTimer(15000)
+                While flash_wait < 4 And WaitTimer.Enabled
                     Application.DoEvents()
                 End While
                 If flash_wait = 5 Or flash_wait < 4 Then
@@ -400,8 +400,8 @@ Partial Friend Class FrmTerminal
         End While
         ' After the last chunk this waits up to 15 seconds for the device to report success (4).
         ' HandleFileSentOrCancelled then reports whatever state was reached.
-        RestartTimer3(15000)
-        While Timer3.Enabled
+        RestartWaitTimer(15000)
+        While WaitTimer.Enabled
             Application.DoEvents()
             If flash_wait = 4 Then Exit While
         End While
@@ -512,16 +512,16 @@ Partial Friend Class FrmTerminal
     ''' Disabling first makes the countdown restart from the full interval. Callers poll Enabled as
     ''' a delay.
     ''' </summary>
-    Friend Sub RestartTimer3(ByVal interval As Integer)
-        Timer3.Enabled = False
-        Timer3.Interval = interval
-        Timer3.Enabled = True
+    Friend Sub RestartWaitTimer(ByVal interval As Integer)
+        WaitTimer.Enabled = False
+        WaitTimer.Interval = interval
+        WaitTimer.Enabled = True
     End Sub
 
-    Friend Sub RestartTimer4(ByVal interval As Integer)
-        Timer4.Enabled = False
-        Timer4.Interval = interval
-        Timer4.Enabled = True
+    Friend Sub RestartReplyEndTimer(ByVal interval As Integer)
+        ReplyEndTimer.Enabled = False
+        ReplyEndTimer.Interval = interval
+        ReplyEndTimer.Enabled = True
     End Sub
 
     ' Updates embosser status indicators to reflect newly enabled state
@@ -565,17 +565,17 @@ Partial Friend Class FrmTerminal
         DataAfterParsing = If(MemFlash, Data, TextParser.Parse(Data))
         ' Handles generally echo of characters for binary transfers
         If ReceiveNoEcho Then
-            ' In no-echo binary transfers, received text is only counted. Timer4 restarts on each
+            ' In no-echo binary transfers, received text is only counted. ReplyEndTimer restarts on each
             ' chunk, so it fires only after a quiet gap (2 s for mimic or boot transfers).
-            Timer4.Enabled = False
+            ReplyEndTimer.Enabled = False
             SentCharactersCount = SentCharactersCount + DataAfterParsing.Length
             If BootVersion Then
                 ProgressDisplay.SetProgress(SentCharactersCount)
             End If
             If mimicOn Or BootVersion Then
-                Timer4.Interval = 2000
+                ReplyEndTimer.Interval = 2000
             End If
-            Timer4.Enabled = True
+            ReplyEndTimer.Enabled = True
         ElseIf Not MemFlash Then
             If TxtTerm.ReadOnly = False Then
                 DataAfterParsing = TextParser.ClearTextForDisplay(DataAfterParsing)
@@ -584,7 +584,7 @@ Partial Friend Class FrmTerminal
         End If
 
         If WaitCmd Then
-            If DoDir Then RestartTimer4(1000)
+            If DoDir Then RestartReplyEndTimer(1000)
             TmpStr = TmpStr & Data
         ElseIf filename <> Nothing Then
             Dim Res As MsgBoxResult = MsgBoxResult.Cancel
@@ -609,10 +609,10 @@ Partial Friend Class FrmTerminal
             Loop Until Res = MsgBoxResult.Cancel
         End If
         If Not MemFlash Then
-            ' In display-file or mimic mode Timer4 restarts on each chunk; otherwise the caret
+            ' In display-file or mimic mode ReplyEndTimer restarts on each chunk; otherwise the caret
             ' moves to the end to keep the latest text in view.
             If DisplayFile > 1 Or MimicDisplay Then
-                RestartTimer4(5000)
+                RestartReplyEndTimer(5000)
             Else
                 TxtTerm.SelectionStart = TxtTerm.Text.Length
             End If
@@ -655,7 +655,7 @@ Partial Friend Class FrmTerminal
 
         If WaitCmd Then
             If DoDir Then
-                RestartTimer4(1000)
+                RestartReplyEndTimer(1000)
             End If
             TmpStr = TmpStr & Data
         End If
@@ -669,9 +669,9 @@ ErrHandler:
             If DisplayFile > 1 Or MimicDisplay Then
                 MBTest = True
                 SendCommand(StartCmd & "a", 0, False, False)
-                RestartTimer4(2000)
+                RestartReplyEndTimer(2000)
                 Cursor.Current = Cursors.Default
-                While Timer4.Enabled
+                While ReplyEndTimer.Enabled
                     Application.DoEvents()
                 End While
                 MBTest = False
@@ -750,7 +750,7 @@ ErrHandler:
                 If KorCount > 0 Then
                     KorCount -= 1
                 Else
-                    Timer2.Enabled = True
+                    KoreanKeyTimer.Enabled = True
                     For n = 0 To length - 1
                         str1 = Chr(buffer(n))
                         Select Case str1

@@ -200,11 +200,11 @@ Module Module1
             ConnectFailure = True
         End If
         TmpStr = ""
-        FrmTerminal.DefInstance.Timer3.Enabled = False
+        FrmTerminal.DefInstance.WaitTimer.Enabled = False
         ' The send-phase timer never runs faster than 500 ms, so a zero or short timeInterval
         ' still gives each write time to complete.
-        If timeInterval > 500 Then FrmTerminal.DefInstance.Timer3.Interval = timeInterval Else FrmTerminal.DefInstance.Timer3.Interval = 500
-        FrmTerminal.DefInstance.Timer3.Enabled = True
+        If timeInterval > 500 Then FrmTerminal.DefInstance.WaitTimer.Interval = timeInterval Else FrmTerminal.DefInstance.WaitTimer.Interval = 500
+        FrmTerminal.DefInstance.WaitTimer.Enabled = True
         For count = 0 To commandText.Length - 1
             txt = commandText.Chars(count)
             If mbEmulatorMode > 0 Then
@@ -232,7 +232,7 @@ Module Module1
         ConnectFailure = False
         MBFile = False
 
-        FrmTerminal.DefInstance.Timer3.Enabled = False
+        FrmTerminal.DefInstance.WaitTimer.Enabled = False
         mbCmdName = MBCommand.None
         ' The interpolation puts braces around BUILD, so only the braced form of the command
         ' counts as a build query.
@@ -241,14 +241,14 @@ Module Module1
         End If
 
         If waitStatus Then
-            ' Directory listings are timed by Timer4 at one second. All other replies use Timer3
+            ' Directory listings are timed by ReplyEndTimer at one second. All other replies use WaitTimer
             ' with timeInterval as given, without the 500 ms floor.
             If DoDir Then
-                FrmTerminal.DefInstance.Timer4.Interval = 1000
-                FrmTerminal.DefInstance.Timer4.Enabled = True
+                FrmTerminal.DefInstance.ReplyEndTimer.Interval = 1000
+                FrmTerminal.DefInstance.ReplyEndTimer.Enabled = True
             Else
-                FrmTerminal.DefInstance.Timer3.Interval = timeInterval
-                FrmTerminal.DefInstance.Timer3.Enabled = True
+                FrmTerminal.DefInstance.WaitTimer.Interval = timeInterval
+                FrmTerminal.DefInstance.WaitTimer.Enabled = True
             End If
             Do
                 Application.DoEvents()
@@ -257,8 +257,8 @@ Module Module1
                 If mbCmdName = MBCommand.Build Then
                     If TmpStr.Length > 0 Then
                         If TmpStr.Chars(TmpStr.Length - 1) = "b" Then
-                            FrmTerminal.DefInstance.Timer3.Interval = 1000
-                            FrmTerminal.DefInstance.Timer3.Enabled = False
+                            FrmTerminal.DefInstance.WaitTimer.Interval = 1000
+                            FrmTerminal.DefInstance.WaitTimer.Enabled = False
                             WaitCmd = False
                         End If
                     End If
@@ -371,7 +371,7 @@ Module Module1
 
     ''' <summary>
     ''' Fills DirTxt with one entry per non-blank reply line and sets DirLen to the count. DoDir
-    ''' makes SendCommand time the reply with Timer4.
+    ''' makes SendCommand time the reply with ReplyEndTimer.
     ''' </summary>
     Public Sub DirCmd()
         Dim LastPos As Integer, position, endPos As Integer

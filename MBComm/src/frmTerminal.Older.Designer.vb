@@ -12,10 +12,10 @@ Friend Partial Class frmTerminal
         Me._imgConnected_0 = New System.Windows.Forms.PictureBox
         Me._imgNotConnected_1 = New System.Windows.Forms.PictureBox
         Me._imgConnected_1 = New System.Windows.Forms.PictureBox
-        Me.Timer4 = New System.Windows.Forms.Timer(Me.components)
-        Me.Timer3 = New System.Windows.Forms.Timer(Me.components)
-        Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.ReplyEndTimer = New System.Windows.Forms.Timer(Me.components)
+        Me.WaitTimer = New System.Windows.Forms.Timer(Me.components)
+        Me.KoreanKeyTimer = New System.Windows.Forms.Timer(Me.components)
+        Me.ConnectTimeTimer = New System.Windows.Forms.Timer(Me.components)
         Me.imlToolbarIcons = New System.Windows.Forms.ImageList(Me.components)
         Me.tbrToolbar = New System.Windows.Forms.ToolBar
         Me.OpenLogFile = New System.Windows.Forms.ToolBarButton
@@ -136,21 +136,21 @@ Friend Partial Class frmTerminal
         Me._imgConnected_1.TabStop = False
         Me.ToolTip1.SetToolTip(Me._imgConnected_1, "Toggles Mimic")
         '
-        'Timer4
+        'ReplyEndTimer
         '
-        Me.Timer4.Interval = 5000
+        Me.ReplyEndTimer.Interval = 5000
         '
-        'Timer3
+        'WaitTimer
         '
-        Me.Timer3.Interval = 1000
+        Me.WaitTimer.Interval = 1000
         '
-        'Timer2
+        'KoreanKeyTimer
         '
-        Me.Timer2.Interval = 50
+        Me.KoreanKeyTimer.Interval = 50
         '
-        'Timer1
+        'ConnectTimeTimer
         '
-        Me.Timer1.Interval = 1000
+        Me.ConnectTimeTimer.Interval = 1000
         '
         'imlToolbarIcons
         '

@@ -124,7 +124,7 @@ Partial Friend Class frmTerminal
         End If
         init_mb()
         Echo = False
-        Timer2.Enabled = True
+        KoreanKeyTimer.Enabled = True
         isBluetoothSupported = False
     End Sub
     Private Sub LanguageClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -627,8 +627,8 @@ Partial Friend Class frmTerminal
             MimicDisplay = True
             mnuMimicDisconnect.Enabled = False
             ' The interval is 30000 ms, or 30 seconds.
-            Timer4.Interval = 30000
-            Timer4.Enabled = True
+            ReplyEndTimer.Interval = 30000
+            ReplyEndTimer.Enabled = True
 
         Else
             tbrToolbar.Buttons.Item("EmbossFile").Enabled = False

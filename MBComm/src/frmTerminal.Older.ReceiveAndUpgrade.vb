@@ -155,13 +155,13 @@ Partial Friend Class frmTerminal
         DoProcessShow = True
 
         If mimicOn = True Then
-            ' Mimic mode gets 30000 ms on Timer4, and other modes get 5000 ms.
-            Timer4.Interval = 30000
+            ' Mimic mode gets 30000 ms on ReplyEndTimer, and other modes get 5000 ms.
+            ReplyEndTimer.Interval = 30000
         Else
-            Timer4.Interval = 5000
+            ReplyEndTimer.Interval = 5000
         End If
 
-        Timer4.Enabled = True
+        ReplyEndTimer.Enabled = True
         ReceiveFinished = False
 
         ' #### v3.5 support
@@ -173,7 +173,7 @@ Partial Friend Class frmTerminal
 
         StartTiming()
 
-        ' The wait ends on Cancel, on ReceiveFinished, or once Timer4 has been disabled.
+        ' The wait ends on Cancel, on ReceiveFinished, or once ReplyEndTimer has been disabled.
         Do
 
             System.Windows.Forms.Application.DoEvents()
@@ -195,7 +195,7 @@ Partial Friend Class frmTerminal
                     frmCancelSend.DefInstance.Command1.Visible = False
                 End If
             End If
-        Loop Until CancelSend = True Or ReceiveFinished = True Or Timer4.Enabled = False
+        Loop Until CancelSend = True Or ReceiveFinished = True Or ReplyEndTimer.Enabled = False
 
         ReceiveNoEcho = False
         CancelSend = True
@@ -680,14 +680,14 @@ ConvertFailed:
         Trace.WriteLine(String.Format("AxMSCom.Write(...,...,{0:d}) - 2", temparray.Length))
         AxMSCom.Write(temparray, 0, temparray.Length)
 
-        Timer3.Enabled = False
+        WaitTimer.Enabled = False
 
-        ' The 250 ms wait ends only when Timer3 is disabled, while DoEvents keeps the UI
+        ' The 250 ms wait ends only when WaitTimer is disabled, while DoEvents keeps the UI
         ' running.
-        Timer3.Interval = 250
+        WaitTimer.Interval = 250
 
-        Timer3.Enabled = True
-        While Timer3.Enabled
+        WaitTimer.Enabled = True
+        While WaitTimer.Enabled
             Application.DoEvents()
         End While
 

@@ -216,8 +216,8 @@ Partial Friend Class frmTerminal
                     ' Nothing in this loop changes flash_wait or checks CancelSend. It ends when
                     ' flash_wait is raised to 4 or more while DoEvents runs, or after 15 s without
                     ' an answer. A value of 5, or no answer, is handled as a refusal just below.
-                    Timer3.Enabled = False : Timer3.Interval = 15000 : Timer3.Enabled = True
-                    Do While flash_wait < 4 And Timer3.Enabled = True
+                    WaitTimer.Enabled = False : WaitTimer.Interval = 15000 : WaitTimer.Enabled = True
+                    Do While flash_wait < 4 And WaitTimer.Enabled = True
 
                         System.Windows.Forms.Application.DoEvents()
                     Loop
@@ -475,10 +475,10 @@ Partial Friend Class frmTerminal
                 End If
             End While
             ' This waits up to 15 s for flash_wait to reach 4. Nothing inside the loop clears
-            ' Timer3.Enabled, so the loop ends only when the timer is disabled or flash_wait
+            ' WaitTimer.Enabled, so the loop ends only when the timer is disabled or flash_wait
             ' becomes 4.
-            Timer3.Enabled = False : Timer3.Interval = 15000 : Timer3.Enabled = True
-            While Timer3.Enabled = True
+            WaitTimer.Enabled = False : WaitTimer.Interval = 15000 : WaitTimer.Enabled = True
+            While WaitTimer.Enabled = True
                 System.Windows.Forms.Application.DoEvents()
                 If flash_wait = 4 Then
 
@@ -546,8 +546,8 @@ Partial Friend Class frmTerminal
                 End If
             End While
             ' This gives the port 200 ms after the last USB chunk before clean-up.
-            Timer3.Enabled = False : Timer3.Interval = 200 : Timer3.Enabled = True
-            While Timer3.Enabled = True
+            WaitTimer.Enabled = False : WaitTimer.Interval = 200 : WaitTimer.Enabled = True
+            While WaitTimer.Enabled = True
 
                 System.Windows.Forms.Application.DoEvents()
 
@@ -635,8 +635,8 @@ Partial Friend Class frmTerminal
         If to_mimic = False Then
             If BootVersion = False Then
                 ' A 1 s pause comes before "end" is sent.
-                Timer3.Enabled = False : Timer3.Interval = 1000 : Timer3.Enabled = True
-                While Timer3.Enabled = True
+                WaitTimer.Enabled = False : WaitTimer.Interval = 1000 : WaitTimer.Enabled = True
+                While WaitTimer.Enabled = True
                     System.Windows.Forms.Application.DoEvents()
                 End While
                 SendCommand2(StartCmd & "end" & EndCmd, 0, False)

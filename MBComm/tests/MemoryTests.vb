@@ -103,7 +103,7 @@ Public Class MemoryTests
         Using device As New StandInDevice(Files("NOTE", "Milk" & vbCrLf & "Bread" & vbCrLf)), form = OpenTerminal()
             Connect(form, device)
             Answering(Sub() form.MnuDisplayFile.PerformClick(), AfterLoad(Sub(f) Click(f, "Display")))
-            WaitFor(Function() DisplayFile = 0 AndAlso Not form.Timer4.Enabled)
+            WaitFor(Function() DisplayFile = 0 AndAlso Not form.ReplyEndTimer.Enabled)
             Assert.Equal("Milk" & vbCrLf & "Bread" & vbCrLf, form.TxtTerm.Text)
             ' Embossing is off while the file comes, and on again after it.
             Dim emAndPr = Function() device.Logged("CMD").Where(Function(c) c.StartsWith("em") OrElse c.StartsWith("pr"))
